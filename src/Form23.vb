@@ -384,52 +384,52 @@ Public Class Form23
         For i = 1 To st.Length
             ' Þ and Ý only switch rootson. While it is on, plain denominator characters sit 4 px
             ' lower. The state lasts past the fraction until Ý or the end of the call.
-            If Left(st, 1) = "Þ" Then
+            If Microsoft.VisualBasic.Left(st, 1) = "Þ" Then
                 rootson = True
-            ElseIf Left(st, 1) = "Ý" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ý" Then
                 rootson = False
-            ElseIf Left(st, 1) >= "a" And Left(st, i) < "{" Then
-                g.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + mlng, yy - 6 + 2)
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, i) < "{" Then
+                g.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, xx + mlng, yy - 6 + 2)
+                If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
                     mlng = mlng + 22
                 Else
                     mlng = mlng + 15
                 End If
                 moji = moji + 1
-            ElseIf Left(st, 1) = "~" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "~" Then
                 g.DrawString("3", fonttype2, Brushes.Black, xx + mlng + 3, yy)
                 mlng = mlng + 12
                 moji = moji + 1
-            ElseIf Left(st, 1) = "Í" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Í" Then
                 g2.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g2.DrawString("(", fonttype1, Brushes.Black, -7, 0)
                 g.DrawImage(bm2, xx + mlng + 5, yy - 12, 50, 200)
                 mlng = mlng + 11
                 moji = moji + 1
-            ElseIf Left(st, 1) = "Ì" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ì" Then
                 g2.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g2.DrawString(")", fonttype1, Brushes.Black, -4, 0)
                 g.DrawImage(bm2, xx + mlng + 3, yy - 12, 50, 200)
                 mlng = mlng + 14 - 5 + 3
                 moji = moji + 1
-            ElseIf Left(st, 1) = "Ú" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ú" Then
                 g2.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g2.DrawString("{", fonttype1, Brushes.Black, -7, 0)
                 g.DrawImage(bm2, xx + mlng + 5, yy - 12, 50, 200)
                 mlng = mlng + 11
                 moji = moji + 1
-            ElseIf Left(st, 1) = "Ù" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ù" Then
                 g2.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g2.DrawString("}", fonttype1, Brushes.Black, -4, 0)
                 g.DrawImage(bm2, xx + mlng + 3, yy - 12, 50, 200)
                 mlng = mlng + 14 - 5 + 3
                 moji = moji + 1
-            ElseIf Left(st, 1) = "&" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "&" Then
                 ' An unmatched closing marker makes IndexOf return -1, and Left then throws. The
                 ' same holds for @, ¢ and #.
                 st = st.Remove(0, 1) & "   "
                 k = st.IndexOf("&")
-                htti = Left(st, k)
+                htti = Microsoft.VisualBasic.Left(st, k)
                 stn = ""
                 For i2 = 1 To htti.Length + 2
                     stn = stn & " "
@@ -442,10 +442,10 @@ Public Class Form23
                 mlng = mlng + htti.Length * 16 + 24
                 moji = moji + htti.Length + 1
                 g.DrawLine(pen1b, xx + mlng - htti.Length * 16, yy + 1, xx + mlng, yy + 1)
-            ElseIf Left(st, 1) = "@" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "@" Then
                 st = st.Remove(0, 1) & "   "
                 k = st.IndexOf("@")
-                htti = Left(st, k)
+                htti = Microsoft.VisualBasic.Left(st, k)
                 stn = ""
                 For i2 = 1 To htti.Length + 2
                     stn = stn & " "
@@ -454,10 +454,10 @@ Public Class Form23
                 g.DrawString(htti, fonttype1, Brushes.Black, xx + mlng + 3, yy)
                 mlng = mlng + htti.Length * 16
                 moji = moji + htti.Length
-            ElseIf Left(st, 1) = "¢" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "¢" Then
                 st = st.Remove(0, 1) & "   "
                 k = st.IndexOf("¢")
-                htti = Left(st, k)
+                htti = Microsoft.VisualBasic.Left(st, k)
                 stn = ""
                 For i2 = 1 To htti.Length + 2
                     stn = stn & " "
@@ -468,32 +468,32 @@ Public Class Form23
                 moji = moji + htti.Length
                 g.DrawArc(pen1b, mlng - htti.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
 
-            ElseIf Left(st, 1) = "Æ" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then
                 g.DrawString("+", fonttype1, Brushes.Black, xx + mlng + 3, yy - 2)
                 g.DrawString("-", fonttype1, Brushes.Black, xx + mlng + 3, yy + 8)
                 mlng = mlng + 17
                 moji = moji + 1
-            ElseIf Left(st, 1) = "^" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "^" Then
                 g.DrawString("2", fonttype2, Brushes.Black, xx + mlng + 3, yy)
                 mlng = mlng + 12
                 moji = moji + 1
 
-            ElseIf Left(st, 1) = "Ò" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ò" Then
                 g.DrawString("2", fonttype2, Brushes.Black, xx + mlng + 3, yy - 12)
                 mlng = mlng + 12
                 moji = moji + 1
 
-            ElseIf Left(st, 1) = "Ó" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ó" Then
                 g.DrawString("3", fonttype2, Brushes.Black, xx + mlng + 3, yy - 12)
                 mlng = mlng + 12
                 moji = moji + 1
-            ElseIf Left(st, 1) = "#" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "#" Then
                 st = st.Remove(0, 1) & "  "
                 k = st.IndexOf("/")
-                htti = Left(st, k)
+                htti = Microsoft.VisualBasic.Left(st, k)
                 st = st.Remove(0, k + 1) & "                   　  "
                 k = st.IndexOf("#")
-                hj = Left(st, k)
+                hj = Microsoft.VisualBasic.Left(st, k)
                 st = st.Remove(0, k) & "                    　 "
                 mlng = mlng + 2
                 ' A numerator of "0" draws a plain 0. A denominator of "1" draws only the
@@ -674,11 +674,11 @@ Public Class Form23
             Else
                 ' A single-byte Shift_JIS character advances 14 px and counts 1. ° advances 12 px
                 ' but counts 2. Any other full-width character advances 28 px and counts 2.
-                g.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + mlng, yy)
-                If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                g.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype1, Brushes.Black, xx + mlng, yy)
+                If Microsoft.VisualBasic.Left(st, 1).Length = LenB(Microsoft.VisualBasic.Left(st, 1)) Then
                     mlng = mlng + 14
                     moji = moji + 1
-                ElseIf Left(st, 1) = "°" Then
+                ElseIf Microsoft.VisualBasic.Left(st, 1) = "°" Then
                     mlng = mlng + 12
                     moji = moji + 2
                 Else
@@ -735,46 +735,46 @@ Public Class Form23
         moji = 0
         For i = 1 To st.Length
 
-            If Left(st, 1) >= "a" And Left(st, i) <= "z" Then
-                g3.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + mlng, yy - 6 + 2)
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, i) <= "z" Then
+                g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, xx + mlng, yy - 6 + 2)
+                If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
                     mlng = mlng + 22
                 Else
                     mlng = mlng + 15
                 End If
                 moji = moji + 1
-            ElseIf Left(st, 1) = "~" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "~" Then
                 g3.DrawString("3", fonttype2, Brushes.Black, xx + mlng + 3, yy)
                 mlng = mlng + 12
                 moji = moji + 1
-            ElseIf Left(st, 1) = "Í" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Í" Then
                 g2.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g2.DrawString("(", fonttype1, Brushes.Black, -7, 0)
                 g3.DrawImage(bm2, xx + mlng + 5, yy - 12, 50, 200)
                 mlng = mlng + 11
                 moji = moji + 1
-            ElseIf Left(st, 1) = "Ì" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ì" Then
                 g2.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g2.DrawString(")", fonttype1, Brushes.Black, -4, 0)
                 g3.DrawImage(bm2, xx + mlng + 3, yy - 12, 50, 200)
                 mlng = mlng + 14 - 5 + 3
                 moji = moji + 1
-            ElseIf Left(st, 1) = "Ú" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ú" Then
                 g2.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g2.DrawString("{", fonttype1, Brushes.Black, -7, 0)
                 g3.DrawImage(bm2, xx + mlng + 5, yy - 12, 50, 200)
                 mlng = mlng + 11
                 moji = moji + 1
-            ElseIf Left(st, 1) = "Ù" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ù" Then
                 g2.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g2.DrawString("}", fonttype1, Brushes.Black, -4, 0)
                 g3.DrawImage(bm2, xx + mlng + 3, yy - 12, 50, 200)
                 mlng = mlng + 14 - 5 + 3
                 moji = moji + 1
-            ElseIf Left(st, 1) = "&" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "&" Then
                 st = st.Remove(0, 1) & "   "
                 k = st.IndexOf("&")
-                htti = Left(st, k)
+                htti = Microsoft.VisualBasic.Left(st, k)
                 stn = ""
                 For i2 = 1 To htti.Length + 2
                     stn = stn & " "
@@ -785,10 +785,10 @@ Public Class Form23
                 mlng = mlng + htti.Length * 16 + 24
                 moji = moji + htti.Length + 1
                 g3.DrawLine(pen1b, xx + mlng - htti.Length * 16, yy + 1, xx + mlng, yy + 1)
-            ElseIf Left(st, 1) = "@" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "@" Then
                 st = st.Remove(0, 1) & "   "
                 k = st.IndexOf("@")
-                htti = Left(st, k)
+                htti = Microsoft.VisualBasic.Left(st, k)
                 stn = ""
                 For i2 = 1 To htti.Length + 2
                     stn = stn & " "
@@ -797,10 +797,10 @@ Public Class Form23
                 g3.DrawString(htti, fonttype1, Brushes.Black, xx + mlng + 3, yy)
                 mlng = mlng + htti.Length * 16
                 moji = moji + htti.Length
-            ElseIf Left(st, 1) = "¢" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "¢" Then
                 st = st.Remove(0, 1) & "   "
                 k = st.IndexOf("¢")
-                htti = Left(st, k)
+                htti = Microsoft.VisualBasic.Left(st, k)
                 stn = ""
                 For i2 = 1 To htti.Length + 2
                     stn = stn & " "
@@ -810,30 +810,30 @@ Public Class Form23
                 mlng = mlng + htti.Length * 16
                 moji = moji + htti.Length
                 g3.DrawArc(pen1b, mlng - htti.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
-            ElseIf Left(st, 1) = "Æ" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then
                 g3.DrawString("+", fonttype1, Brushes.Black, xx + mlng + 3, yy - 2)
                 g3.DrawString("-", fonttype1, Brushes.Black, xx + mlng + 3, yy + 8)
                 mlng = mlng + 17
                 moji = moji + 1
-            ElseIf Left(st, 1) = "^" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "^" Then
                 g3.DrawString("2", fonttype2, Brushes.Black, xx + mlng + 3, yy)
                 mlng = mlng + 12
                 moji = moji + 1
-            ElseIf Left(st, 1) = "Ò" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ò" Then
                 g3.DrawString("2", fonttype2, Brushes.Black, xx + mlng + 3, yy - 12)
                 mlng = mlng + 12
                 moji = moji + 1
-            ElseIf Left(st, 1) = "Ó" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ó" Then
                 g3.DrawString("3", fonttype2, Brushes.Black, xx + mlng + 3, yy - 12)
                 mlng = mlng + 12
                 moji = moji + 1
-            ElseIf Left(st, 1) = "#" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "#" Then
                 st = st.Remove(0, 1) & "  "
                 k = st.IndexOf("/")
-                htti = Left(st, k)
+                htti = Microsoft.VisualBasic.Left(st, k)
                 st = st.Remove(0, k + 1) & "                   　  "
                 k = st.IndexOf("#")
-                hj = Left(st, k)
+                hj = Microsoft.VisualBasic.Left(st, k)
                 st = st.Remove(0, k) & "                    　 "
                 mlng = mlng + 2
                 If htti = "0" Then
@@ -954,11 +954,11 @@ Public Class Form23
                     End If
                 End If
             Else
-                g3.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + mlng, yy)
-                If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype1, Brushes.Black, xx + mlng, yy)
+                If Microsoft.VisualBasic.Left(st, 1).Length = LenB(Microsoft.VisualBasic.Left(st, 1)) Then
                     mlng = mlng + 14
                     moji = moji + 1
-                ElseIf Left(st, 1) = "°" Then
+                ElseIf Microsoft.VisualBasic.Left(st, 1) = "°" Then
                     mlng = mlng + 12
                     moji = moji + 2
                 Else

@@ -202,19 +202,19 @@ Public Class Form26
         ' spaces.
         For i = 1 To st.Length
             '
-            If Left(st, 1) = "Þ" Then
+            If Microsoft.VisualBasic.Left(st, 1) = "Þ" Then
                 ' Þ and Ý switch ss on and off. ss lowers plain denominator characters by 4 px,
                 ' and it stays set after the fraction ends.
                 ss = True
                 '
-            ElseIf Left(st, 1) = "Ý" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ý" Then
                 ss = False
                 '
-            ElseIf Left(st, 1) >= "a" And Left(st, i) < "{" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, i) < "{" Then
                 ' Lowercase Latin letters use the italic fonttype3, raised 4 px. m and w take 22
                 ' px instead of 15.
-                g.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + xx1, yy - 6 + 2)
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+                g.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, xx + xx1, yy - 6 + 2)
+                If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
                     xx1 = xx1 + 22
                 Else
                     xx1 = xx1 + 15
@@ -222,7 +222,7 @@ Public Class Form26
 
                 yy1 = yy1 + 1
                 '
-            ElseIf Left(st, 1) = "~" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "~" Then
                 '　3乗
                 g.DrawString("3", fonttype2, Brushes.Black, xx + xx1 + 3, yy)
                 ' Superscripts in fonttype2 (~ for 3, ¡ for 4, ^, and the raised Ò and Ó) all
@@ -230,13 +230,13 @@ Public Class Form26
                 xx1 = xx1 + 12
                 yy1 = yy1 + 1
                 '
-            ElseIf Left(st, 1) = "¡" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "¡" Then
                 '　4乗
                 g.DrawString("4", fonttype2, Brushes.Black, xx + xx1 + 3, yy)
                 xx1 = xx1 + 12
                 yy1 = yy1 + 1
                 '
-            ElseIf Left(st, 1) = "Í" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Í" Then
                 '　(
                 tg.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 ' The bracket is drawn into a 50×100 bitmap and stretched to 50×200, twice its
@@ -248,7 +248,7 @@ Public Class Form26
                 xx1 = xx1 + 11
                 yy1 = yy1 + 1
                 '
-            ElseIf Left(st, 1) = "Ì" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ì" Then
                 '　)
                 tg.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 tg.DrawString(")", fonttype1, Brushes.Black, -4, 0)
@@ -256,7 +256,7 @@ Public Class Form26
                 xx1 = xx1 + 14 - 5 + 3
                 yy1 = yy1 + 1
                 '
-            ElseIf Left(st, 1) = "Ú" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ú" Then
                 '　{
                 tg.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 tg.DrawString("{", fonttype1, Brushes.Black, -7, 0)
@@ -264,7 +264,7 @@ Public Class Form26
                 xx1 = xx1 + 11
                 yy1 = yy1 + 1
                 '
-            ElseIf Left(st, 1) = "Ù" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ù" Then
                 '　}
                 tg.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 tg.DrawString("}", fonttype1, Brushes.Black, -4, 0)
@@ -272,7 +272,7 @@ Public Class Form26
                 xx1 = xx1 + 14 - 5 + 3
                 yy1 = yy1 + 1
                 '
-            ElseIf Left(st, 1) = "&" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "&" Then
                 '　√
                 st = st.Remove(0, 1) + "   "
                 ' Root markup is &content&, with the content drawn 19 px after the sign under an
@@ -280,7 +280,7 @@ Public Class Form26
                 ' wrapping. A missing closing & makes IndexOf return -1 and Left raise an
                 ' exception.
                 iti = st.IndexOf("&")
-                s1 = Left(st, iti)
+                s1 = Microsoft.VisualBasic.Left(st, iti)
                 s2 = ""
                 For j = 1 To s1.Length + 2
                     s2 = s2 + " "
@@ -292,13 +292,13 @@ Public Class Form26
                 yy1 = yy1 + s1.Length + 1
                 g.DrawLine(pen1b, xx + xx1 - s1.Length * 16, yy + 1, xx + xx1, yy + 1)
                 '
-            ElseIf Left(st, 1) = "@" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "@" Then
                 '　根ではない
                 st = st.Remove(0, 1) + "   "
                 ' @content@ draws the group as one unit at 16 px per character, so the wrap check
                 ' never splits it.
                 iti = st.IndexOf("@")
-                s1 = Left(st, iti)
+                s1 = Microsoft.VisualBasic.Left(st, iti)
                 s2 = ""
                 For j = 1 To s1.Length + 2
                     s2 = s2 + " "
@@ -308,12 +308,12 @@ Public Class Form26
                 xx1 = xx1 + s1.Length * 16
                 yy1 = yy1 + s1.Length
                 '
-            ElseIf Left(st, 1) = "¢" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "¢" Then
                 '　ベクトル
                 st = st.Remove(0, 1) + "   "
                 ' ¢content¢ draws the group with an arc over it, also as one unit.
                 iti = st.IndexOf("¢")
-                s1 = Left(st, iti)
+                s1 = Microsoft.VisualBasic.Left(st, iti)
                 s2 = ""
                 For j = 1 To s1.Length + 2
                     s2 = s2 + " "
@@ -324,7 +324,7 @@ Public Class Form26
                 yy1 = yy1 + s1.Length
                 g.DrawArc(pen1b, xx1 - s1.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
                 '
-            ElseIf Left(st, 1) = "Æ" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then
                 'プラマイ
                 g.DrawString("+", fonttype1, Brushes.Black, xx + xx1 + 3, yy - 2)
                 g.DrawString("-", fonttype1, Brushes.Black, xx + xx1 + 3, yy + 8)
@@ -332,34 +332,34 @@ Public Class Form26
                 yy1 = yy1 + 1
                 '　2乗
                 '
-            ElseIf Left(st, 1) = "^" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "^" Then
                 g.DrawString("2", fonttype2, Brushes.Black, xx + xx1 + 3, yy)
                 xx1 = xx1 + 12
                 yy1 = yy1 + 1
                 '
-            ElseIf Left(st, 1) = "Ò" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ò" Then
                 '　2乗
                 g.DrawString("2", fonttype2, Brushes.Black, xx + xx1 + 3, yy - 12)
                 xx1 = xx1 + 12
                 yy1 = yy1 + 1
                 '
-            ElseIf Left(st, 1) = "Ó" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ó" Then
                 '　3乗
                 g.DrawString("3", fonttype2, Brushes.Black, xx + xx1 + 3, yy - 12)
                 xx1 = xx1 + 12
                 yy1 = yy1 + 1
                 '
-            ElseIf Left(st, 1) = "#" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "#" Then
                 '　分数
                 st = st.Remove(0, 1) + "  "
                 ' Fraction markup is #numerator/denominator#. Without a "/" or a closing "#",
                 ' IndexOf returns -1 and Left raises an exception. The long space padding keeps st
                 ' from running out before the loop ends.
                 iti = st.IndexOf("/")
-                s1 = Left(st, iti)
+                s1 = Microsoft.VisualBasic.Left(st, iti)
                 st = st.Remove(0, iti + 1) + "                   　  "
                 iti = st.IndexOf("#")
-                s2 = Left(st, iti)
+                s2 = Microsoft.VisualBasic.Left(st, iti)
                 st = st.Remove(0, iti) + "                    　 "
                 xx1 = xx1 + 2
                 ' A numerator of "0" prints just 0, and a denominator of "1" prints the numerator
@@ -530,11 +530,11 @@ Public Class Form26
                 ' A plain character that is one byte in Shift_JIS is half-width and takes 14 px
                 ' and 1 unit. Everything else counts 2 units: "°" advances only 12 px and other
                 ' full-width characters 28 px.
-                g.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + xx1, yy)
-                If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                g.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype1, Brushes.Black, xx + xx1, yy)
+                If Microsoft.VisualBasic.Left(st, 1).Length = LenB(Microsoft.VisualBasic.Left(st, 1)) Then
                     xx1 = xx1 + 14
                     yy1 = yy1 + 1
-                ElseIf Left(st, 1) = "°" Then
+                ElseIf Microsoft.VisualBasic.Left(st, 1) = "°" Then
                     xx1 = xx1 + 12
                     yy1 = yy1 + 2
                 Else
@@ -584,28 +584,28 @@ Public Class Form26
         '
         For i = 1 To st.Length
             '
-            If Left(st, 1) >= "a" And Left(st, i) <= "z" Then
-                g3.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + xx1, yy - 6 + 2)
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, i) <= "z" Then
+                g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, xx + xx1, yy - 6 + 2)
+                If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
                     xx1 = xx1 + 22
                 Else
                     xx1 = xx1 + 15
                 End If
                 yy1 = yy1 + 1
                 '
-            ElseIf Left(st, 1) = "~" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "~" Then
                 '　3乗
                 g3.DrawString("3", fonttype2, Brushes.Black, xx + xx1 + 3, yy)
                 xx1 = xx1 + 12
                 yy1 = yy1 + 1
                 '
-            ElseIf Left(st, 1) = "¡" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "¡" Then
                 '　4乗
                 g3.DrawString("4", fonttype2, Brushes.Black, xx + xx1 + 3, yy)
                 xx1 = xx1 + 12
                 yy1 = yy1 + 1
                 '
-            ElseIf Left(st, 1) = "Í" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Í" Then
                 '　(
                 g.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g.DrawString("(", fonttype1, Brushes.Black, -7, 0)
@@ -613,7 +613,7 @@ Public Class Form26
                 xx1 = xx1 + 11
                 yy1 = yy1 + 1
                 '
-            ElseIf Left(st, 1) = "Ì" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ì" Then
                 '　)
                 g.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g.DrawString(")", fonttype1, Brushes.Black, -4, 0)
@@ -621,7 +621,7 @@ Public Class Form26
                 xx1 = xx1 + 14 - 5 + 3
                 yy1 = yy1 + 1
                 '
-            ElseIf Left(st, 1) = "Ú" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ú" Then
                 '　{
                 g.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g.DrawString("{", fonttype1, Brushes.Black, -7, 0)
@@ -629,7 +629,7 @@ Public Class Form26
                 xx1 = xx1 + 11
                 yy1 = yy1 + 1
                 '
-            ElseIf Left(st, 1) = "Ù" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ù" Then
                 '　}
                 g.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g.DrawString("}", fonttype1, Brushes.Black, -4, 0)
@@ -637,11 +637,11 @@ Public Class Form26
                 xx1 = xx1 + 14 - 5 + 3
                 yy1 = yy1 + 1
                 '
-            ElseIf Left(st, 1) = "&" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "&" Then
                 '　√
                 st = st.Remove(0, 1) + "   "
                 iti = st.IndexOf("&")
-                s1 = Left(st, iti)
+                s1 = Microsoft.VisualBasic.Left(st, iti)
                 s2 = ""
                 For j = 1 To s1.Length + 2
                     s2 = s2 + " "
@@ -653,11 +653,11 @@ Public Class Form26
                 yy1 = yy1 + s1.Length + 1
                 g3.DrawLine(pen1b, xx + xx1 - s1.Length * 16, yy + 1, xx + xx1, yy + 1)
                 '
-            ElseIf Left(st, 1) = "@" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "@" Then
                 '　根ではない
                 st = st.Remove(0, 1) + "   "
                 iti = st.IndexOf("@")
-                s1 = Left(st, iti)
+                s1 = Microsoft.VisualBasic.Left(st, iti)
                 s2 = ""
                 For j = 1 To s1.Length + 2
                     s2 = s2 + " "
@@ -667,11 +667,11 @@ Public Class Form26
                 xx1 = xx1 + s1.Length * 16
                 yy1 = yy1 + s1.Length
                 '
-            ElseIf Left(st, 1) = "¢" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "¢" Then
                 '　ベクトル
                 st = st.Remove(0, 1) + "   "
                 iti = st.IndexOf("¢")
-                s1 = Left(st, iti)
+                s1 = Microsoft.VisualBasic.Left(st, iti)
                 s2 = ""
                 For j = 1 To s1.Length + 2
                     s2 = s2 + " "
@@ -682,7 +682,7 @@ Public Class Form26
                 yy1 = yy1 + s1.Length
                 g3.DrawArc(pen1b, xx1 - s1.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
                 '
-            ElseIf Left(st, 1) = "Æ" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then
                 'プラマイ
                 g3.DrawString("+", fonttype1, Brushes.Black, xx + xx1 + 3, yy - 2)
                 g3.DrawString("-", fonttype1, Brushes.Black, xx + xx1 + 3, yy + 8)
@@ -690,31 +690,31 @@ Public Class Form26
                 yy1 = yy1 + 1
                 '　2乗
                 '
-            ElseIf Left(st, 1) = "^" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "^" Then
                 g3.DrawString("2", fonttype2, Brushes.Black, xx + xx1 + 3, yy)
                 xx1 = xx1 + 12
                 yy1 = yy1 + 1
                 '
-            ElseIf Left(st, 1) = "Ò" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ò" Then
                 '　2乗
                 g3.DrawString("2", fonttype2, Brushes.Black, xx + xx1 + 3, yy - 12)
                 xx1 = xx1 + 12
                 yy1 = yy1 + 1
                 '
-            ElseIf Left(st, 1) = "Ó" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ó" Then
                 '　3乗
                 g3.DrawString("3", fonttype2, Brushes.Black, xx + xx1 + 3, yy - 12)
                 xx1 = xx1 + 12
                 yy1 = yy1 + 1
                 '
-            ElseIf Left(st, 1) = "#" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "#" Then
                 '　分数
                 st = st.Remove(0, 1) + "  "
                 iti = st.IndexOf("/")
-                s1 = Left(st, iti)
+                s1 = Microsoft.VisualBasic.Left(st, iti)
                 st = st.Remove(0, iti + 1) + "                   　  "
                 iti = st.IndexOf("#")
-                s2 = Left(st, iti)
+                s2 = Microsoft.VisualBasic.Left(st, iti)
                 st = st.Remove(0, iti) + "                    　 "
                 xx1 = xx1 + 2
                 If s1 = "0" Then
@@ -835,12 +835,12 @@ Public Class Form26
                     yy1 = yy1 + s1.ToString.Length + 1
                 End If
             Else
-                g3.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + xx1, yy)
-                If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype1, Brushes.Black, xx + xx1, yy)
+                If Microsoft.VisualBasic.Left(st, 1).Length = LenB(Microsoft.VisualBasic.Left(st, 1)) Then
                     xx1 = xx1 + 14
                     yy1 = yy1 + 1
                 Else
-                    If Left(st, 1) = "°" Then
+                    If Microsoft.VisualBasic.Left(st, 1) = "°" Then
                         xx1 = xx1 + 12
                     Else
                         xx1 = xx1 + 28

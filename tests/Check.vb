@@ -85,3 +85,22 @@ Friend Module Check
         Return Orders(cards).Where(Function(s) Not s.StartsWith("0")).Distinct().Select(Function(s) Integer.Parse(s)).ToList()
     End Function
 End Module
+
+Friend Module Counting
+    ''' <summary>The 36 throws of a large and a small die.</summary>
+    Public Function Dice() As IEnumerable(Of Integer())
+        Dim all As New List(Of Integer())
+        For a As Integer = 1 To 6
+            For b As Integer = 1 To 6
+                all.Add({a, b})
+            Next
+        Next
+        Return all
+    End Function
+
+    ''' <summary>The shortest ways on a street grid that go right steps right and up steps up.</summary>
+    Public Function Steps(right As Integer, up As Integer) As Long
+        If right = 0 OrElse up = 0 Then Return 1
+        Return Steps(right - 1, up) + Steps(right, up - 1)
+    End Function
+End Module
