@@ -853,12 +853,12 @@ Public Class Form21
         monst(3) = "　3つの頂点を結んでできる三角形は何個あるか求めなさい。"
         monst(4) = "　4つの頂点を結んでできる四角形は何個あるか求めなさい。"
         itist(1) = 0
-        itist(2) = 40
-        itist(3) = 160
-        itist(4) = 320
-        itist(5) = 90
-        itist(6) = 250
-        itist(7) = 410
+        itist(2) = 80
+        itist(3) = 200
+        itist(4) = 360
+        itist(5) = 130
+        itist(6) = 290
+        itist(7) = 450
     End Sub
 
     ''' <summary>
@@ -897,11 +897,11 @@ Public Class Form21
         monst(4) = "　出た目の数の積が" + k.ToString() + "の倍数になるのは何通りあるか求めなさい。"
         itist(1) = 0
         itist(2) = 80
-        itist(3) = 200
-        itist(4) = 360
-        itist(5) = 130
-        itist(6) = 290
-        itist(7) = 450
+        itist(3) = 240
+        itist(4) = 400
+        itist(5) = 170
+        itist(6) = 330
+        itist(7) = 490
     End Sub
 
     ''' <summary>
