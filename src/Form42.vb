@@ -199,28 +199,28 @@ Public Class Form42
         For i1 As Integer = 1 To st.Length
             ' Þ and Ý only switch the denominator offset flag; they draw nothing and take no
             ' width.
-            If Left(st, 1) = "Þ" Then
+            If Microsoft.VisualBasic.Left(st, 1) = "Þ" Then
                 fra = True
-            ElseIf Left(st, 1) = "Ý" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ý" Then
                 fra = False
-            ElseIf Left(st, 1) >= "a" And Left(st, i1) < "{" Then
-                g.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + tt, yy - 6 + 2)
+            ElseIf Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, i1) < "{" Then
+                g.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, xx + tt, yy - 6 + 2)
                 ' m and w are wider, so they advance 22 px instead of 15.
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+                If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
                     tt += 22
                 Else
                     tt += 15
                 End If
                 ss += 1
-            ElseIf Left(st, 1) = "~" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "~" Then
                 g.DrawString("3", fonttype2, Brushes.Black, xx + tt + 3, yy)
                 tt += 12
                 ss += 1
-            ElseIf Left(st, 1) = "¡" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "¡" Then
                 g.DrawString("4", fonttype2, Brushes.Black, xx + tt + 3, yy)
                 tt += 12
                 ss += 1
-            ElseIf Left(st, 1) = "Í" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Í" Then
                 ' Brackets are drawn on a 50 x 100 scratch image and stretched to 50 x 200. This
                 ' doubles their height so they span both lines of a fraction.
                 g5.FillRectangle(Brushes.White, 0, 0, 50, 100)
@@ -228,31 +228,31 @@ Public Class Form42
                 g.DrawImage(img5, xx + tt + 5, yy - 12, 50, 200)
                 tt += 11
                 ss += 1
-            ElseIf Left(st, 1) = "Ì" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ì" Then
                 g5.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g5.DrawString(")", fonttype1, Brushes.Black, -4, 0)
                 g.DrawImage(img5, xx + tt + 3, yy - 12, 50, 200)
                 tt += 14 - 5 + 3
                 ss += 1
-            ElseIf Left(st, 1) = "Ú" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ú" Then
                 g5.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g5.DrawString("{", fonttype1, Brushes.Black, -7, 0)
                 g.DrawImage(img5, xx + tt + 5, yy - 12, 50, 200)
                 tt += 11
                 ss += 1
-            ElseIf Left(st, 1) = "Ù" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ù" Then
                 g5.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g5.DrawString("}", fonttype1, Brushes.Black, -4, 0)
                 g.DrawImage(img5, xx + tt + 3, yy - 12, 50, 200)
                 tt += 14 - 5 + 3
                 ss += 1
-            ElseIf Left(st, 1) = "&" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "&" Then
                 ' Square root: the text up to the next & goes under the sign. Afterwards st starts
                 ' at the closing &, which the Remove at the bottom of the loop consumes.
                 st = st.Remove(0, 1) + "   "
                 ' If no closing & follows, IndexOf gives -1 and Left throws ArgumentException.
                 fcou = st.IndexOf("&")
-                st1 = Left(st, fcou)
+                st1 = Microsoft.VisualBasic.Left(st, fcou)
                 sp = ""
                 For fc As Integer = 1 To st1.Length + 2
                     sp = sp + " "
@@ -265,10 +265,10 @@ Public Class Form42
                 tt += st1.Length * 16 + 24
                 ss += st1.Length + 1
                 g.DrawLine(pen1b, xx + tt - st1.Length * 16, yy + 1, xx + tt, yy + 1)
-            ElseIf Left(st, 1) = "@" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "@" Then
                 st = st.Remove(0, 1) + "   "
                 fcou = st.IndexOf("@")
-                st1 = Left(st, fcou)
+                st1 = Microsoft.VisualBasic.Left(st, fcou)
                 sp = ""
                 For fc As Integer = 1 To st1.Length + 2
                     sp = sp + " "
@@ -277,10 +277,10 @@ Public Class Form42
                 g.DrawString(st1, fonttype1, Brushes.Black, xx + tt + 3, yy)
                 tt += st1.Length * 16
                 ss += st1.Length
-            ElseIf Left(st, 1) = "¢" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "¢" Then
                 st = st.Remove(0, 1) + "   "
                 fcou = st.IndexOf("¢")
-                st1 = Left(st, fcou)
+                st1 = Microsoft.VisualBasic.Left(st, fcou)
                 sp = ""
                 For fc As Integer = 1 To st1.Length + 2
                     sp = sp + " "
@@ -290,31 +290,31 @@ Public Class Form42
                 tt += st1.Length * 16
                 ss += st1.Length
                 g.DrawArc(pen1b, xx + tt - st1.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
-            ElseIf Left(st, 1) = "Æ" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then
                 ' A + drawn 10 px above a - forms the plus-minus sign.
                 g.DrawString("+", fonttype1, Brushes.Black, xx + tt + 3, yy - 2)
                 g.DrawString("-", fonttype1, Brushes.Black, xx + tt + 3, yy + 8)
                 tt += 17
                 ss += 1
-            ElseIf Left(st, 1) = "^" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "^" Then
                 g.DrawString("2", fonttype2, Brushes.Black, xx + tt + 3, yy)
                 tt += 12
                 ss += 1
-            ElseIf Left(st, 1) = "Ò" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ò" Then
                 g.DrawString("2", fonttype2, Brushes.Black, xx + tt + 3, yy - 12)
                 tt += 12
                 ss += 1
-            ElseIf Left(st, 1) = "Ó" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ó" Then
                 g.DrawString("3", fonttype2, Brushes.Black, xx + tt + 3, yy - 12)
                 tt += 12
                 ss += 1
-            ElseIf Left(st, 1) = "#" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "#" Then
                 st = st.Remove(0, 1) + "  "
                 fcou = st.IndexOf("/")
-                st1 = Left(st, fcou)
+                st1 = Microsoft.VisualBasic.Left(st, fcou)
                 st = st.Remove(0, fcou + 1) + "                   　  "
                 fcou = st.IndexOf("#")
-                st2 = Left(st, fcou)
+                st2 = Microsoft.VisualBasic.Left(st, fcou)
                 st = st.Remove(0, fcou) + "                    　 "
                 tt += 2
                 ' A numerator of 0 prints a lone 0, and a denominator of 1 prints only the
@@ -489,15 +489,15 @@ Public Class Form42
                 End If
 
             Else
-                g.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + tt, yy)
+                g.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype1, Brushes.Black, xx + tt, yy)
                 ' Under Shift_JIS, half-width characters are one byte (advance 14, one unit) and
                 ' full-width characters are two bytes (advance 28, two units). The degree sign is
                 ' two bytes but narrow, so it advances only 12.
-                If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                If Microsoft.VisualBasic.Left(st, 1).Length = LenB(Microsoft.VisualBasic.Left(st, 1)) Then
                     tt += 14
                     ss += 1
                 Else
-                    If Left(st, 1) = "°" Then
+                    If Microsoft.VisualBasic.Left(st, 1) = "°" Then
                         tt += 12
                     Else
                         tt += 28
@@ -554,50 +554,50 @@ Public Class Form42
         tt = 0
         ss = 0
         For i1 As Integer = 1 To st.Length
-            If Left(st, 1) >= "a" And Left(st, i1) <= "z" Then
-                g3.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + tt, yy - 6 + 2)
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, i1) <= "z" Then
+                g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, xx + tt, yy - 6 + 2)
+                If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
                     tt += 22
                 Else
                     tt += 15
                 End If
                 ss += 1
-            ElseIf Left(st, 1) = "~" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "~" Then
                 g3.DrawString("3", fonttype2, Brushes.Black, xx + tt + 3, yy)
                 tt += 12
                 ss += 1
-            ElseIf Left(st, 1) = "¡" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "¡" Then
                 g3.DrawString("4", fonttype2, Brushes.Black, xx + tt + 3, yy)
                 tt += 12
                 ss += 1
-            ElseIf Left(st, 1) = "Í" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Í" Then
                 g5.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g5.DrawString("(", fonttype1, Brushes.Black, -7, 0)
                 g3.DrawImage(img5, xx + tt + 5, yy - 12, 50, 200)
                 tt += 11
                 ss += 1
-            ElseIf Left(st, 1) = "Ì" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ì" Then
                 g5.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g5.DrawString(")", fonttype1, Brushes.Black, -4, 0)
                 g3.DrawImage(img5, xx + tt + 3, yy - 12, 50, 200)
                 tt += 14 - 5 + 3
                 ss += 1
-            ElseIf Left(st, 1) = "Ú" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ú" Then
                 g5.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g5.DrawString("{", fonttype1, Brushes.Black, -7, 0)
                 g3.DrawImage(img5, xx + tt + 5, yy - 12, 50, 200)
                 tt += 11
                 ss += 1
-            ElseIf Left(st, 1) = "Ù" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ù" Then
                 g5.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g5.DrawString("}", fonttype1, Brushes.Black, -4, 0)
                 g3.DrawImage(img5, xx + tt + 3, yy - 12, 50, 200)
                 tt += 14 - 5 + 3
                 ss += 1
-            ElseIf Left(st, 1) = "&" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "&" Then
                 st = st.Remove(0, 1) + "   "
                 fcou = st.IndexOf("&")
-                st1 = Left(st, fcou)
+                st1 = Microsoft.VisualBasic.Left(st, fcou)
                 sp = ""
                 For fc As Integer = 1 To st1.Length + 2
                     sp = sp + " "
@@ -608,10 +608,10 @@ Public Class Form42
                 tt += st1.Length * 16 + 24
                 ss += st1.Length + 1
                 g3.DrawLine(pen1b, xx + tt - st1.Length * 16, yy + 1, xx + tt, yy + 1)
-            ElseIf Left(st, 1) = "@" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "@" Then
                 st = st.Remove(0, 1) + "   "
                 fcou = st.IndexOf("@")
-                st1 = Left(st, fcou)
+                st1 = Microsoft.VisualBasic.Left(st, fcou)
                 sp = ""
                 For fc As Integer = 1 To st1.Length + 2
                     sp = sp + " "
@@ -620,10 +620,10 @@ Public Class Form42
                 g3.DrawString(st1, fonttype1, Brushes.Black, xx + tt + 3, yy)
                 tt += st1.Length * 16
                 ss += st1.Length
-            ElseIf Left(st, 1) = "¢" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "¢" Then
                 st = st.Remove(0, 1) + "   "
                 fcou = st.IndexOf("¢")
-                st1 = Left(st, fcou)
+                st1 = Microsoft.VisualBasic.Left(st, fcou)
                 sp = ""
                 For fc As Integer = 1 To st1.Length + 2
                     sp = sp + " "
@@ -633,30 +633,30 @@ Public Class Form42
                 tt += st1.Length * 16
                 ss += st1.Length
                 g3.DrawArc(pen1b, xx + tt - st1.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
-            ElseIf Left(st, 1) = "Æ" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then
                 g3.DrawString("+", fonttype1, Brushes.Black, xx + tt + 3, yy - 2)
                 g3.DrawString("-", fonttype1, Brushes.Black, xx + tt + 3, yy + 8)
                 tt += 17
                 ss += 1
-            ElseIf Left(st, 1) = "^" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "^" Then
                 g3.DrawString("2", fonttype2, Brushes.Black, xx + tt + 3, yy)
                 tt += 12
                 ss += 1
-            ElseIf Left(st, 1) = "Ò" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ò" Then
                 g3.DrawString("2", fonttype2, Brushes.Black, xx + tt + 3, yy - 12)
                 tt += 12
                 ss += 1
-            ElseIf Left(st, 1) = "Ó" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ó" Then
                 g3.DrawString("3", fonttype2, Brushes.Black, xx + tt + 3, yy - 12)
                 tt += 12
                 ss += 1
-            ElseIf Left(st, 1) = "#" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "#" Then
                 st = st.Remove(0, 1) + "  "
                 fcou = st.IndexOf("/")
-                st1 = Left(st, fcou)
+                st1 = Microsoft.VisualBasic.Left(st, fcou)
                 st = st.Remove(0, fcou + 1) + "                   　  "
                 fcou = st.IndexOf("#")
-                st2 = Left(st, fcou)
+                st2 = Microsoft.VisualBasic.Left(st, fcou)
                 st = st.Remove(0, fcou) + "                    　 "
                 tt += 2
                 If st1 = "0" Then
@@ -776,12 +776,12 @@ Public Class Form42
                 End If
 
             Else
-                g3.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + tt, yy)
-                If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype1, Brushes.Black, xx + tt, yy)
+                If Microsoft.VisualBasic.Left(st, 1).Length = LenB(Microsoft.VisualBasic.Left(st, 1)) Then
                     tt += 14
                     ss += 1
                 Else
-                    If Left(st, 1) = "°" Then
+                    If Microsoft.VisualBasic.Left(st, 1) = "°" Then
                         tt += 12
                     Else
                         tt += 28
@@ -926,15 +926,15 @@ Public Class Form42
                         Case = 3
                             rr = 1290
                     End Select
-                    ' Step counts come from Form31.monkotas(11) to (16); text that is not a number
+                    ' Step counts come from Form41.monkotas(11) to (16); text that is not a number
                     ' makes Integer.Parse throw FormatException.
-                    Zukei2(Integer.Parse(Form31.monkotas(10 + i)))
+                    Zukei2(Integer.Parse(Form41.monkotas(10 + i)))
                     ' The diagram image has an opaque white background, so it must be drawn before
                     ' the problem text or it would cover the text.
                     g.DrawImage(pic, 0, rr)
                     g.DrawString(StrConv(i.ToString, vbWide) + ".", fnt, Brushes.Black, 0, moniti(1) + 13 + rr)
                     gyou2(20, moniti(1) + rr, mondai(i), 20)
-                    Zukei2(Integer.Parse(Form31.monkotas(13 + i)))
+                    Zukei2(Integer.Parse(Form41.monkotas(13 + i)))
                     Dim rr1 As Integer = 653
                     g.DrawImage(pic, rr1, rr)
                     g.DrawString(StrConv((i + 3).ToString, vbWide) + ".", fnt, Brushes.Black, 0 + rr1, moniti(1) + 13 + rr)

@@ -1117,7 +1117,7 @@ Public Class Form43
                 Next
             ' Each staircase is drawn into pic and copied onto the page before the text. pic is
             ' opaque white over 600×600 and would erase any text drawn first. The step count is
-            ' parsed from Form31.monkotas, and a value that is not an integer makes Integer.Parse
+            ' parsed from Form41.monkotas, and a value that is not an integer makes Integer.Parse
             ' throw and stops the load.
             Case 7
                 Dim sa1 As Integer = 653
@@ -1137,7 +1137,7 @@ Public Class Form43
                             sa3 = 0
 
                     End Select
-                    Zukei2(Integer.Parse(Form31.monkotas(10 + ge)))
+                    Zukei2(Integer.Parse(Form41.monkotas(10 + ge)))
                     ' pic is shared by both columns, so Zukei2 has to redraw it before each
                     ' DrawImage.
                     g.DrawImage(pic, 0, sa2)
@@ -1146,7 +1146,7 @@ Public Class Form43
                     gyou2(20, moniti(1) + sa2, mondai(ge), 20)
                     gyou2(50, moniti(5) + sa2, monkotas(ge), 18)
 
-                    Zukei2(Integer.Parse(Form31.monkotas(13 + ge)))
+                    Zukei2(Integer.Parse(Form41.monkotas(13 + ge)))
                     g.DrawImage(pic, sa1, sa2)
                     g.DrawString(StrConv((ge + 3).ToString(), vbWide) & ".", fnt, Brushes.Black, 0 + sa1, moniti(1) + 13 + sa2)
 

@@ -166,30 +166,30 @@ Public Class Form46
         For i = 1 To st.Length
             ' "Þ" sets gyou and "Ý" clears it. While gyou is set, plain denominator characters sit
             ' 4 px lower (yy - 8 instead of yy - 12).
-            If Left(st, 1) = "Þ" Then
+            If Microsoft.VisualBasic.Left(st, 1) = "Þ" Then
                 gyou = True
-            ElseIf Left(st, 1) = "Ý" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ý" Then
 
                 gyou = False
-            ElseIf Left(st, 1) >= "a" And Left(st, i) < "{" Then  '[a/b]****
-                g.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + len1, yy - 6 + 2)
+            ElseIf Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, i) < "{" Then  '[a/b]****
+                g.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, xx + len1, yy - 6 + 2)
                 ' Letters use fonttype3. "m" and "w" advance 22 px and other letters 15 px.
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+                If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
                     len1 = len1 + 22
                 Else
                     len1 = len1 + 15
                 End If
                 space1 = space1 + 1
-            ElseIf Left(st, 1) = "~" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "~" Then
                 ' "~" and "¡" draw a small 3 or 4 on the text line.
                 g.DrawString("3", fonttype2, Brushes.Black, xx + len1 + 3, yy)
                 len1 = len1 + 12
                 space1 = space1 + 1
-            ElseIf Left(st, 1) = "¡" Then   'º
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "¡" Then   'º
                 g.DrawString("4", fonttype2, Brushes.Black, xx + len1 + 3, yy)
                 len1 = len1 + 12
                 space1 = space1 + 1
-            ElseIf Left(st, 1) = "Í" Then   '＜ Í Ì
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Í" Then   '＜ Í Ì
                 g3.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g3.DrawString("(", fonttype1, Brushes.Black, -7, 0)
                 ' The bracket is drawn into a 50 x 100 tile and stretched to 50 x 200. The doubled
@@ -197,30 +197,30 @@ Public Class Form46
                 g.DrawImage(img3, xx + len1 + 5, yy - 12, 50, 200)
                 len1 = len1 + 11
                 space1 = space1 + 1
-            ElseIf Left(st, 1) = "Ì" Then   '＜
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ì" Then   '＜
                 g3.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g3.DrawString(")", fonttype1, Brushes.Black, -4, 0)
                 g.DrawImage(img3, xx + len1 + 3, yy - 12, 50, 200)
                 len1 = len1 + 14 - 5 + 3
                 space1 = space1 + 1
-            ElseIf Left(st, 1) = "Ú" Then   '＜ Í Ì
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ú" Then   '＜ Í Ì
                 g3.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g3.DrawString("{", fonttype1, Brushes.Black, -7, 0)
                 g.DrawImage(img3, xx + len1 + 5, yy - 12, 50, 200)
                 len1 = len1 + 11
                 space1 = space1 + 1
-            ElseIf Left(st, 1) = "Ù" Then   '＜
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ù" Then   '＜
                 g3.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g3.DrawString("}", fonttype1, Brushes.Black, -4, 0)
                 g.DrawImage(img3, xx + len1 + 3, yy - 12, 50, 200)
                 len1 = len1 + 14 - 5 + 3
                 space1 = space1 + 1
-            ElseIf Left(st, 1) = "&" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "&" Then
                 ' The closing marker is searched for after the opening one is dropped. The
                 ' appended spaces stand in for the characters this single pass consumes.
                 st = st.Remove(0, 1) & "   "
                 len = st.IndexOf("&")
-                lr = Left(st, len)
+                lr = Microsoft.VisualBasic.Left(st, len)
                 wk2 = ""
                 For j = 1 To lr.Length + 2
                     wk2 += " "
@@ -235,10 +235,10 @@ Public Class Form46
                 len1 = len1 + lr.Length * 16 + 24
                 space1 = space1 + lr.Length + 1
                 g.DrawLine(pen1b, xx + len1 - lr.Length * 16, yy + 1, xx + len1, yy + 1)
-            ElseIf Left(st, 1) = "@" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "@" Then
                 st = st.Remove(0, 1) & "   "
                 len = st.IndexOf("@")
-                lr = Left(st, len)
+                lr = Microsoft.VisualBasic.Left(st, len)
                 wk2 = ""
                 For j = 1 To lr.Length + 2
                     wk2 += " "
@@ -248,10 +248,10 @@ Public Class Form46
                 g.DrawString(lr, fonttype1, Brushes.Black, xx + len1 + 3, yy)
                 len1 = len1 + lr.Length * 16
                 space1 = space1 + lr.Length
-            ElseIf Left(st, 1) = "¢" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "¢" Then
                 st = st.Remove(0, 1) & "   "
                 len = st.IndexOf("¢")
-                lr = Left(st, len)
+                lr = Microsoft.VisualBasic.Left(st, len)
                 wk2 = ""
                 For j = 1 To lr.Length + 2
                     wk2 += " "
@@ -263,34 +263,34 @@ Public Class Form46
                 ' GDI+ measures angles clockwise, so 185 to 355 degrees is the upper half of a 24
                 ' x 10 ellipse. It is placed near the middle of the text.
                 g.DrawArc(pen1b, xx + len1 - lr.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
-            ElseIf Left(st, 1) = "Æ" Then    '...............*****
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then    '...............*****
                 ' "Æ" stacks + above -, 10 px apart.
                 g.DrawString("+", fonttype1, Brushes.Black, xx + len1 + 3, yy - 2)
                 g.DrawString("-", fonttype1, Brushes.Black, xx + len1 + 3, yy + 8)
                 len1 = len1 + 17
                 space1 = space1 + 1
-            ElseIf Left(st, 1) = "^" Then    '[2/5]
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "^" Then    '[2/5]
                 g.DrawString("2", fonttype2, Brushes.Black, xx + len1 + 3, yy)
                 len1 = len1 + 12
                 space1 = space1 + 1
-            ElseIf Left(st, 1) = "Ò" Then    '[2/5]
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ò" Then    '[2/5]
                 g.DrawString("2", fonttype2, Brushes.Black, xx + len1 + 3, yy - 12)
                 len1 = len1 + 12
                 space1 = space1 + 1
-            ElseIf Left(st, 1) = "Ó" Then    '[3/7]
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ó" Then    '[3/7]
                 g.DrawString("3", fonttype2, Brushes.Black, xx + len1 + 3, yy - 12)
                 len1 = len1 + 12
                 space1 = space1 + 1
 
-            ElseIf Left(st, 1) = "#" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "#" Then
                 ' "#" starts a fraction written as #numerator/denominator#. lq is the text before
                 ' "/" and lr is the text before the closing "#".
                 st = st.Remove(0, 1) & "  "
                 len = st.IndexOf("/")
-                lq = Left(st, len)
+                lq = Microsoft.VisualBasic.Left(st, len)
                 st = st.Remove(0, len + 1) & "                   　  "
                 len = st.IndexOf("#")
-                lr = Left(st, len)
+                lr = Microsoft.VisualBasic.Left(st, len)
                 st = st.Remove(0, len) & "                    　 "
 
                 len1 = len1 + 2
@@ -462,15 +462,15 @@ Public Class Form46
                     End If
                 End If
             Else            '[toku/kotu] [～a][a～][b/b]ß   *****
-                g.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + len1, yy)
+                g.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype1, Brushes.Black, xx + len1, yy)
                 ' If the Shift_JIS byte count equals the character count, the character is
                 ' single-byte and advances 14 px. Double-byte characters advance 28 px, except
                 ' "°", which advances 12 px.
-                If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                If Microsoft.VisualBasic.Left(st, 1).Length = LenB(Microsoft.VisualBasic.Left(st, 1)) Then
                     len1 = len1 + 14
                     space1 = space1 + 1
                 Else
-                    If Left(st, 1) = "°" Then
+                    If Microsoft.VisualBasic.Left(st, 1) = "°" Then
                         len1 = len1 + 12
                     Else
                         len1 = len1 + 28
@@ -513,52 +513,52 @@ Public Class Form46
         len1 = 0
         space1 = 0
         For i = 1 To st.Length
-            If Left(st, 1) >= "a" And Left(st, i) <= "z" Then  '[a/b]****
-                g3.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + len1, yy - 6 + 2)
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, i) <= "z" Then  '[a/b]****
+                g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, xx + len1, yy - 6 + 2)
+                If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
                     len1 = len1 + 22
                 Else
                     len1 = len1 + 15
                 End If
                 space1 = space1 + 1
-            ElseIf Left(st, 1) = "~" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "~" Then
                 g3.DrawString("3", fonttype2, Brushes.Black, xx + len1 + 3, yy)
                 len1 = len1 + 12
                 space1 = space1 + 1
 
-            ElseIf Left(st, 1) = "¡" Then   'º
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "¡" Then   'º
                 g3.DrawString("4", fonttype2, Brushes.Black, xx + len1 + 3, yy)
                 len1 = len1 + 12
                 space1 = space1 + 1
 
-            ElseIf Left(st, 1) = "Í" Then   '＜ Í Ì
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Í" Then   '＜ Í Ì
                 g5.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g5.DrawString("(", fonttype1, Brushes.Black, -7, 0)
                 g3.DrawImage(img5, xx + len1 + 5, yy - 12, 50, 200)
                 len1 = len1 + 11
                 space1 = space1 + 1
-            ElseIf Left(st, 1) = "Ì" Then   '＜
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ì" Then   '＜
                 g5.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g5.DrawString(")", fonttype1, Brushes.Black, -4, 0)
                 g3.DrawImage(img5, xx + len1 + 3, yy - 12, 50, 200)
                 len1 = len1 + 14 - 5 + 3
                 space1 = space1 + 1
-            ElseIf Left(st, 1) = "Ú" Then   '＜ Í Ì
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ú" Then   '＜ Í Ì
                 g5.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g5.DrawString("{", fonttype1, Brushes.Black, -7, 0)
                 g3.DrawImage(img5, xx + len1 + 5, yy - 12, 50, 200)
                 len1 = len1 + 11
                 space1 = space1 + 1
-            ElseIf Left(st, 1) = "Ù" Then   '＜
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ù" Then   '＜
                 g5.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g5.DrawString("}", fonttype1, Brushes.Black, -4, 0)
                 g3.DrawImage(img5, xx + len1 + 3, yy - 12, 50, 200)
                 len1 = len1 + 14 - 5 + 3
                 space1 = space1 + 1
-            ElseIf Left(st, 1) = "&" Then    'g3
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "&" Then    'g3
                 st = st.Remove(0, 1) & "   "
                 len = st.IndexOf("&")
-                lr = Left(st, len)
+                lr = Microsoft.VisualBasic.Left(st, len)
                 wk2 = ""
                 For j = 1 To lr.Length + 2
                     wk2 += " "
@@ -570,10 +570,10 @@ Public Class Form46
                 len1 = len1 + lr.Length * 16 + 24
                 space1 = space1 + lr.Length + 1
                 g3.DrawLine(pen1b, xx + len1 - lr.Length * 16, yy + 1, xx + len1, yy + 1)
-            ElseIf Left(st, 1) = "@" Then    'g3
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "@" Then    'g3
                 st = st.Remove(0, 1) & "   "
                 len = st.IndexOf("@")
-                lr = Left(st, len)
+                lr = Microsoft.VisualBasic.Left(st, len)
                 wk2 = ""
                 For j = 1 To lr.Length + 2
                     wk2 += " "
@@ -582,10 +582,10 @@ Public Class Form46
                 g3.DrawString(lr, fonttype1, Brushes.Black, xx + len1 + 3, yy)
                 len1 = len1 + lr.Length * 16
                 space1 = space1 + lr.Length
-            ElseIf Left(st, 1) = "¢" Then    'g3
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "¢" Then    'g3
                 st = st.Remove(0, 1) & "   "
                 len = st.IndexOf("¢")
-                lr = Left(st, len)
+                lr = Microsoft.VisualBasic.Left(st, len)
                 wk2 = ""
                 For j = 1 To lr.Length + 2
                     wk2 += " "
@@ -595,30 +595,30 @@ Public Class Form46
                 len1 = len1 + lr.Length * 16
                 space1 = space1 + lr.Length
                 g3.DrawArc(pen1b, len1 - lr.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
-            ElseIf Left(st, 1) = "Æ" Then    '...............*****
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then    '...............*****
                 g3.DrawString("+", fonttype1, Brushes.Black, xx + len1 + 3, yy - 2)
                 g3.DrawString("-", fonttype1, Brushes.Black, xx + len1 + 3, yy + 8)
                 len1 = len1 + 17
                 space1 = space1 + 1
-            ElseIf Left(st, 1) = "^" Then    '[2/5]
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "^" Then    '[2/5]
                 g3.DrawString("2", fonttype2, Brushes.Black, xx + len1 + 3, yy)
                 len1 = len1 + 12
                 space1 = space1 + 1
-            ElseIf Left(st, 1) = "Ò" Then    '[2/5]
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ò" Then    '[2/5]
                 g3.DrawString("2", fonttype2, Brushes.Black, xx + len1 + 3, yy - 12)
                 len1 = len1 + 12
                 space1 = space1 + 1
-            ElseIf Left(st, 1) = "Ó" Then    '[3/7]
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ó" Then    '[3/7]
                 g3.DrawString("3", fonttype2, Brushes.Black, xx + len1 + 3, yy - 12)
                 len1 = len1 + 12
                 space1 = space1 + 1
-            ElseIf Left(st, 1) = "#" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "#" Then
                 st = st.Remove(0, 1) & "  "
                 len = st.IndexOf("/")
-                lq = Left(st, len)
+                lq = Microsoft.VisualBasic.Left(st, len)
                 st = st.Remove(0, len + 1) & "                   　  "
                 len = st.IndexOf("#")
-                lr = Left(st, len)
+                lr = Microsoft.VisualBasic.Left(st, len)
                 st = st.Remove(0, len) & "                    　 "
                 len1 = len1 + 2
                 If lq = "0" Then   ''0-3x一行
@@ -735,12 +735,12 @@ Public Class Form46
                     End If
                 End If
             Else
-                g3.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + len1, yy)
-                If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype1, Brushes.Black, xx + len1, yy)
+                If Microsoft.VisualBasic.Left(st, 1).Length = LenB(Microsoft.VisualBasic.Left(st, 1)) Then
                     len1 = len1 + 14
                     space1 = space1 + 1
                 Else
-                    If Left(st, 1) = "°" Then
+                    If Microsoft.VisualBasic.Left(st, 1) = "°" Then
                         len1 = len1 + 12
                     Else
                         len1 = len1 + 28
