@@ -197,57 +197,57 @@ Public Class Form57
         For i = 1 To st.Length
             ' These two markers only switch the subscript flag. The flag affects denominator
             ' placement only, and the markers themselves draw nothing.
-            If Left(st, 1) = "Þ" Then
+            If Microsoft.VisualBasic.Left(st, 1) = "Þ" Then
                 subscript = True
-            ElseIf Left(st, 1) = "Ý" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ý" Then
                 subscript = False
-            ElseIf Left(st, 1) >= "a" And Left(st, i) < "{" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, i) < "{" Then
                 ' Lowercase Latin letters use the italic fonttype3, raised 4 px. m and w get 22 px
                 ' instead of 15 px because they are wider.
-                g.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + x, yy - 6 + 2)
+                g.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, xx + x, yy - 6 + 2)
                 '縦幅入れる
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+                If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
                     x = x + 22
                 Else
                     x = x + 15
                 End If
                 y = y + 1
-            ElseIf Left(st, 1) = "~" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "~" Then
                 g.DrawString("3", fonttype2, Brushes.Black, xx + x + 3, yy)
                 x = x + 12
                 y = y + 1
-            ElseIf Left(st, 1) = "Í" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Í" Then
                 'ALTかっこ
                 g33.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g33.DrawString("(", fonttype1, Brushes.Black, -7, 0)
                 g.DrawImage(img33, xx + x + 5, yy - 12, 50, 200)
                 x = x + 11
                 y = y + 1
-            ElseIf Left(st, 1) = "Ì" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ì" Then
                 'ALTかっこ
                 g33.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g33.DrawString(")", fonttype1, Brushes.Black, -4, 0)
                 g.DrawImage(img33, xx + x + 3, yy - 12, 50, 200)
                 x = x + 14 - 5 + 3
                 y = y + 1
-            ElseIf Left(st, 1) = "Ú" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ú" Then
                 'ALTかっこ
                 g33.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g33.DrawString("{", fonttype1, Brushes.Black, -7, 0)
                 g.DrawImage(img33, xx + x + 5, yy - 12, 50, 200)
                 x = x + 11
                 y = y + 1
-            ElseIf Left(st, 1) = "Ù" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ù" Then
                 'ALTかっこ
                 g33.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g33.DrawString("}", fonttype1, Brushes.Black, -4, 0)
                 g.DrawImage(img33, xx + x + 3, yy - 12, 50, 200)
                 x = x + 14 - 5 + 3
                 y = y + 1
-            ElseIf Left(st, 1) = "&" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "&" Then
                 st = st.Remove(0, 1) + "   "
                 ma = st.IndexOf("&")
-                s22 = Left(st, ma)
+                s22 = Microsoft.VisualBasic.Left(st, ma)
                 s23 = ""
                 For lp = 1 To s22.Length + 2
                     s23 = s23 + " "
@@ -260,10 +260,10 @@ Public Class Form57
                 x = x + (s22.Length * 16) + 24
                 y = y + s22.Length + 1
                 g.DrawLine(pen1b, xx + x - (s22.Length * 16), yy + 1, xx + x, yy + 1)
-            ElseIf Left(st, 1) = "@" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "@" Then
                 st = st.Remove(0, 1) + "   "
                 ma = st.IndexOf("@")
-                s22 = Left(st, ma)
+                s22 = Microsoft.VisualBasic.Left(st, ma)
                 s23 = ""
                 For lp = 1 To s22.Length + 2
                     s23 = s23 + " "
@@ -272,10 +272,10 @@ Public Class Form57
                 g.DrawString(s22, fonttype1, Brushes.Black, xx + x + 3, yy)
                 x = x + s22.Length * 16
                 y = y + s22.Length
-            ElseIf Left(st, 1) = "¢" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "¢" Then
                 st = st.Remove(0, 1) + "   "
                 ma = st.IndexOf("¢")
-                s22 = Left(st, ma)
+                s22 = Microsoft.VisualBasic.Left(st, ma)
                 s23 = ""
                 For lp = 1 To s22.Length + 2
                     s23 = s23 + " "
@@ -285,34 +285,34 @@ Public Class Form57
                 x = x + s22.Length * 16
                 y = y + s22.Length
                 g.DrawArc(pen1b, x - s22.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
-            ElseIf Left(st, 1) = "Æ" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then
                 ' Draws + over - as one stacked sign, 17 px wide.
                 g.DrawString("+", fonttype1, Brushes.Black, xx + x + 3, yy - 2)
                 g.DrawString("-", fonttype1, Brushes.Black, xx + x + 3, yy + 8)
                 x = x + 17
                 y = y + 1
-            ElseIf Left(st, 1) = "^" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "^" Then
                 ' ^ draws a small 2 on the baseline. Ò and Ó draw a small 2 or 3 raised 12 px. ~
                 ' draws a small 3 on the baseline.
                 g.DrawString("2", fonttype2, Brushes.Black, xx + x + 3, yy)
                 x = x + 12
                 y = y + 1
-            ElseIf Left(st, 1) = "Ò" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ò" Then
                 g.DrawString("2", fonttype2, Brushes.Black, xx + x + 3, yy - 12)
                 x = x + 12
                 y = y + 1
-            ElseIf Left(st, 1) = "Ó" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ó" Then
                 g.DrawString("3", fonttype2, Brushes.Black, xx + x + 3, yy - 12)
                 x = x + 12
                 y = y + 1
-            ElseIf Left(st, 1) = "#" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "#" Then
                 '分数
                 st = st.Remove(0, 1) + "  "
                 bun = st.IndexOf("/")
-                s22 = Left(st, bun)
+                s22 = Microsoft.VisualBasic.Left(st, bun)
                 st = st.Remove(0, bun + 1) + "                   　  "
                 bun = st.IndexOf("#")
-                s23 = Left(st, bun)
+                s23 = Microsoft.VisualBasic.Left(st, bun)
                 st = st.Remove(0, bun) + "                    　 "
                 x = x + 2
                 ' A numerator of "0" draws only 0 with no bar. A denominator of "1" draws the
@@ -486,16 +486,16 @@ Public Class Form57
                     End If
                 End If
             Else
-                g.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + x, yy)
+                g.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype1, Brushes.Black, xx + x, yy)
 
                 ' Shift_JIS byte count equal to the character count means a half-width character,
                 ' which advances 14 px. Otherwise the character is full-width and advances 28 px.
                 ' When ° reaches this branch it advances only 12 px.
-                If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                If Microsoft.VisualBasic.Left(st, 1).Length = LenB(Microsoft.VisualBasic.Left(st, 1)) Then
                     x = x + 14   '全角文字はマイナス把握
                     y = y + 1
                 Else
-                    If Left(st, 1) = "°" Then
+                    If Microsoft.VisualBasic.Left(st, 1) = "°" Then
                         x = x + 12
                     Else
                         x = x + 28   '全角文字はマイナス把握
@@ -560,51 +560,51 @@ Public Class Form57
         x = 0
         y = 0
         For i = 1 To st.Length
-            If (Left(st, 1) >= "a" And Left(st, i) <= "z") Then
-                g3.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + x, yy - 6 + 2)
+            If (Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, i) <= "z") Then
+                g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, xx + x, yy - 6 + 2)
                 '縦幅入れる
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+                If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
                     x = x + 22
                 Else
                     x = x + 15
                 End If
                 y = y + 1
-            ElseIf Left(st, 1) = "~" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "~" Then
                 g3.DrawString("3", fonttype2, Brushes.Black, xx + x + 3, yy)
                 x = x + 12
                 y = y + 1
-            ElseIf Left(st, 1) = "Í" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Í" Then
                 'ALTかっこ
                 g33.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g33.DrawString("(", fonttype1, Brushes.Black, -7, 0)
                 g3.DrawImage(img33, xx + x + 5, yy - 12, 50, 200)
                 x = x + 11
                 y = y + 1
-            ElseIf Left(st, 1) = "Ì" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ì" Then
                 'ALTかっこ
                 g33.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g33.DrawString(")", fonttype1, Brushes.Black, -4, 0)
                 g3.DrawImage(img33, xx + x + 3, yy - 12, 50, 200)
                 x = x + 14 - 5 + 3
                 y = y + 1
-            ElseIf Left(st, 1) = "Ú" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ú" Then
                 'ALTかっこ
                 g33.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g33.DrawString("{", fonttype1, Brushes.Black, -7, 0)
                 g3.DrawImage(img33, xx + x + 5, yy - 12, 50, 200)
                 x = x + 11
                 y = y + 1
-            ElseIf Left(st, 1) = "Ù" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ù" Then
                 'ALTかっこ
                 g33.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g33.DrawString("}", fonttype1, Brushes.Black, -4, 0)
                 g3.DrawImage(img33, xx + x + 3, yy - 12, 50, 200)
                 x = x + 14 - 5 + 3
                 y = y + 1
-            ElseIf Left(st, 1) = "&" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "&" Then
                 st = st.Remove(0, 1) + "   "
                 ma = st.IndexOf("&")
-                s22 = Left(st, ma)
+                s22 = Microsoft.VisualBasic.Left(st, ma)
                 s23 = ""
                 For lp = 1 To s22.Length + 2
                     s23 = s23 + " "
@@ -615,10 +615,10 @@ Public Class Form57
                 x = x + (s22.Length * 16) + 24
                 y = y + s22.Length + 1
                 g3.DrawLine(pen1b, xx + x - (s22.Length * 16), yy + 1, xx + x, yy + 1)
-            ElseIf Left(st, 1) = "@" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "@" Then
                 st = st.Remove(0, 1) + "   "
                 ma = st.IndexOf("@")
-                s22 = Left(st, ma)
+                s22 = Microsoft.VisualBasic.Left(st, ma)
                 s23 = ""
                 For lp = 1 To s22.Length + 2
                     s23 = s23 + " "
@@ -627,10 +627,10 @@ Public Class Form57
                 g3.DrawString(s22, fonttype1, Brushes.Black, xx + x + 3, yy)
                 x = x + s22.Length * 16
                 y = y + s22.Length
-            ElseIf Left(st, 1) = "¢" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "¢" Then
                 st = st.Remove(0, 1) + "   "
                 ma = st.IndexOf("¢")
-                s22 = Left(st, ma)
+                s22 = Microsoft.VisualBasic.Left(st, ma)
                 s23 = ""
                 For lp = 1 To s22.Length + 2
                     s23 = s23 + " "
@@ -640,30 +640,30 @@ Public Class Form57
                 x = x + s22.Length * 16
                 y = y + s22.Length
                 g3.DrawArc(pen1b, x - s22.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
-            ElseIf Left(st, 1) = "Æ" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then
                 g3.DrawString("+", fonttype1, Brushes.Black, xx + x + 3, yy - 2)
                 g3.DrawString("-", fonttype1, Brushes.Black, xx + x + 3, yy + 8)
                 x = x + 17
                 y = y + 1
-            ElseIf Left(st, 1) = "^" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "^" Then
                 g3.DrawString("2", fonttype2, Brushes.Black, xx + x + 3, yy)
                 x = x + 12
                 y = y + 1
-            ElseIf Left(st, 1) = "Ò" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ò" Then
                 g3.DrawString("2", fonttype2, Brushes.Black, xx + x + 3, yy - 12)
                 x = x + 12
                 y = y + 1
-            ElseIf Left(st, 1) = "Ó" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ó" Then
                 g3.DrawString("3", fonttype2, Brushes.Black, xx + x + 3, yy - 12)
                 x = x + 12
                 y = y + 1
-            ElseIf Left(st, 1) = "#" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "#" Then
                 st = st.Remove(0, 1) + "  "
                 bun = st.IndexOf("/")
-                s22 = Left(st, bun)
+                s22 = Microsoft.VisualBasic.Left(st, bun)
                 st = st.Remove(0, bun + 1) + "                   　  "
                 bun = st.IndexOf("#")
-                s23 = Left(st, bun)
+                s23 = Microsoft.VisualBasic.Left(st, bun)
                 st = st.Remove(0, bun) + "                    　 "
                 x = x + 2
                 If s22 = "0" Then
@@ -784,13 +784,13 @@ Public Class Form57
                     End If
                 End If
             Else
-                g3.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + x, yy)
+                g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype1, Brushes.Black, xx + x, yy)
 
-                If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                If Microsoft.VisualBasic.Left(st, 1).Length = LenB(Microsoft.VisualBasic.Left(st, 1)) Then
                     x = x + 14   '全角文字はマイナス把握
                     y = y + 1
                 Else
-                    If Left(st, 1) = "°" Then
+                    If Microsoft.VisualBasic.Left(st, 1) = "°" Then
                         x = x + 12
                     Else
                         x = x + 28   '全角文字はマイナス把握
