@@ -219,30 +219,30 @@ Public Class Form62
         ' spaces to keep st from running empty before the last st.Remove(0, 1).
         For x1 = 1 To st.Length '全体文字数
             ' Þ and Ý only switch rui; they draw nothing and take no width.
-            If Left(st, 1) = "Þ" Then 'ルビ開始指定文字
+            If Microsoft.VisualBasic.Left(st, 1) = "Þ" Then 'ルビ開始指定文字
                 rui = True
-            ElseIf Left(st, 1) = "Ý" Then 'ルビ終了指定文字
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ý" Then 'ルビ終了指定文字
                 rui = False
-            ElseIf Left(st, 1) >= "a" And Left(st, x1) < "{" Then
-                g.DrawString(Left(st, 1), fonttype3, Brushes.Black, CSng(xx + zengw), CSng(yy - 6 + 2))
+            ElseIf Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, x1) < "{" Then
+                g.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, CSng(xx + zengw), CSng(yy - 6 + 2))
                 ' m and w advance 22 px and other letters 15 px, each counting one unit.
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+                If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
                     zengw = zengw + 22
                 Else
                     zengw = zengw + 15 'アルファベット
                 End If
                 zengw2 = zengw2 + 1 'アルファベット
-            ElseIf Left(st, 1) = "~" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "~" Then
                 g.DrawString("3", fonttype2, Brushes.Black, CSng(xx + zengw + 3), CSng(yy))
                 zengw = zengw + 12 '全角 
                 zengw2 = zengw2 + 1 '全角 
 
-            ElseIf Left(st, 1) = "¡" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "¡" Then
                 g.DrawString("4", fonttype2, Brushes.Black, CSng(xx + zengw + 3), CSng(yy))
                 zengw = zengw + 12 '全角 
                 zengw2 = zengw2 + 1 '全角 
 
-            ElseIf Left(st, 1) = "Í" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Í" Then
                 ' The bracket is drawn into a 50x100 tile and stretched to 50x200, which doubles
                 ' its height so it spans both rows of a fraction. The tile is refilled white each
                 ' time because every bracket reuses it.
@@ -251,26 +251,26 @@ Public Class Form62
                 g.DrawImage(img34, xx + zengw + 5, yy - 12, 50, 200)
                 zengw = zengw + 11 '全角
                 zengw2 = zengw2 + 1 '全角 
-            ElseIf Left(st, 1) = "Ì" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ì" Then
                 g34.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g34.DrawString(")", fonttype1, Brushes.Black, -4, 0)
                 g.DrawImage(img34, xx + zengw + 3, yy - 12, 50, 200)
                 zengw = zengw + 14 - 5 + 3 '全角
                 zengw2 = zengw2 + 1 '全角 
-            ElseIf Left(st, 1) = "Ú" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ú" Then
                 g34.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g34.DrawString("{", fonttype1, Brushes.Black, -7, 0)
                 g.DrawImage(img34, xx + zengw + 5, yy - 12, 50, 200)
                 zengw = zengw + 11 '全角
                 zengw2 = zengw2 + 1 '全角 
-            ElseIf Left(st, 1) = "Ù" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ù" Then
                 g34.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g34.DrawString("}", fonttype1, Brushes.Black, -4, 0)
                 g.DrawImage(img34, xx + zengw + 3, yy - 12, 50, 200)
                 zengw = zengw + 14 - 5 + 3 '全角
                 zengw2 = zengw2 + 1 '全角 
 
-            ElseIf Left(st, 1) = "&" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "&" Then
                 ' Root token &text&. The marker is dropped, and the radicand is drawn after a √
                 ' with an overline of 16 px per character. st is left at the closing &, which the
                 ' Remove at the loop end drops. The padding (3 spaces, then the radicand length
@@ -278,7 +278,7 @@ Public Class Form62
                 ' IndexOf return -1, and Left then throws.
                 st = st.Remove(0, 1) & "   "
                 zz = st.IndexOf("&")
-                zz1 = Left(st, zz)
+                zz1 = Microsoft.VisualBasic.Left(st, zz)
                 kk = ""
                 For k1 = 1 To zz1.Length + 2
                     kk = kk & " "
@@ -289,12 +289,12 @@ Public Class Form62
                 zengw = zengw + zz1.Length * 16 + 24
                 zengw2 = zengw2 + zz1.Length + 1
                 g.DrawLine(pen1b, CSng(xx + zengw - zz1.Length * 16), CSng(yy + 1), CSng(xx + zengw), CSng(yy + 1))
-            ElseIf Left(st, 1) = "@" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "@" Then
                 ' Same token handling as the root case, but the text between the @ markers is
                 ' drawn plainly at 16 px per character.
                 st = st.Remove(0, 1) & "   "
                 zz = st.IndexOf("@")
-                zz1 = Left(st, zz)
+                zz1 = Microsoft.VisualBasic.Left(st, zz)
                 kk = ""
                 For k1 = 1 To zz1.Length + 2
                     kk = kk & " "
@@ -303,12 +303,12 @@ Public Class Form62
                 g.DrawString(zz1, fonttype1, Brushes.Black, CSng(xx + zengw + 3), CSng(yy))
                 zengw = zengw + zz1.Length * 16
                 zengw2 = zengw2 + zz1.Length
-            ElseIf Left(st, 1) = "¢" Then '⌒
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "¢" Then '⌒
                 ' Same as the @ token, with an arc added over the text. GDI+ measures angles
                 ' clockwise from the x-axis, so 185 to 355 degrees traces the upper half.
                 st = st.Remove(0, 1) & "   "
                 zz = st.IndexOf("¢")
-                zz1 = Left(st, zz)
+                zz1 = Microsoft.VisualBasic.Left(st, zz)
                 kk = ""
                 For k1 = 1 To zz1.Length + 2
                     kk = kk & " "
@@ -318,36 +318,36 @@ Public Class Form62
                 zengw = zengw + zz1.Length * 16
                 zengw2 = zengw2 + zz1.Length
                 g.DrawArc(pen1b, zengw - zz1.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
-            ElseIf Left(st, 1) = "Æ" Then '複合数
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then '複合数
                 ' Draws + above - as a single 17 px sign.
                 g.DrawString("+", fonttype1, Brushes.Black, CSng(xx + zengw + 3), CSng(yy - 2))
                 g.DrawString("-", fonttype1, Brushes.Black, CSng(xx + zengw + 3), CSng(yy + 8))
                 zengw = zengw + 17 '全角
                 zengw2 = zengw2 + 1
-            ElseIf Left(st, 1) = "^" Then 'べき乗
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "^" Then 'べき乗
                 g.DrawString("2", fonttype2, Brushes.Black, CSng(xx + zengw + 3), CSng(yy))
                 zengw = zengw + 12 '全角 
                 zengw2 = zengw2 + 1 '全角 
-            ElseIf Left(st, 1) = "Ò" Then 'べき乗
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ò" Then 'べき乗
                 ' Ò and Ó draw 2 and 3 raised 12 px. ^, ~ and ¡ draw 2, 3 and 4 on the text line
                 ' in the smaller fonttype2.
                 g.DrawString("2", fonttype2, Brushes.Black, CSng(xx + zengw + 3), CSng(yy - 12))
                 zengw = zengw + 12 '全角 
                 zengw2 = zengw2 + 1 '全角 
-            ElseIf Left(st, 1) = "Ó" Then 'べき乗
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ó" Then 'べき乗
                 g.DrawString("3", fonttype2, Brushes.Black, CSng(xx + zengw + 3), CSng(yy - 12))
                 zengw = zengw + 12 '全角 
                 zengw2 = zengw2 + 1 '全角 
-            ElseIf Left(st, 1) = "#" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "#" Then
                 ' Fraction token #numerator/denominator#. Both parts are cut out, and st is padded
                 ' with spaces and one full-width space. The closing # is left for the Remove at
                 ' the loop end, so both the / and the closing # are required.
                 st = st.Remove(0, 1) & "  "
                 zz = st.IndexOf("/")
-                zz1 = Left(st, zz)
+                zz1 = Microsoft.VisualBasic.Left(st, zz)
                 st = st.Remove(0, zz + 1) & "                   " & "　  "
                 zz = st.IndexOf("#")
-                zz2 = Left(st, zz)
+                zz2 = Microsoft.VisualBasic.Left(st, zz)
                 st = st.Remove(0, zz) & "                    " & "　 "
 
                 zengw = zengw + 2 '全角
@@ -519,16 +519,16 @@ Public Class Form62
                 End If
 
             Else
-                g.DrawString(Left(st, 1), fonttype1, Brushes.Black, CSng(xx + zengw), CSng(yy))
+                g.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype1, Brushes.Black, CSng(xx + zengw), CSng(yy))
                 ' Equal length and byte count means a half-width character: 14 px and one unit.
                 ' Anything else is full-width: 28 px and two units.
-                If Left(st, 1).Length = LenB(Left(st, 1)) Then  '半角
+                If Microsoft.VisualBasic.Left(st, 1).Length = LenB(Microsoft.VisualBasic.Left(st, 1)) Then  '半角
                     zengw = zengw + 14
                     zengw2 = zengw2 + 1
                 Else
                     ' ° takes 2 Shift_JIS bytes but is drawn narrow, so it advances only 12 px
                     ' while still counting two units.
-                    If Left(st, 1) = "°" Then  'や　※　記号では発生
+                    If Microsoft.VisualBasic.Left(st, 1) = "°" Then  'や　※　記号では発生
                         zengw = zengw + 12
                     Else
                         zengw = zengw + 28 '全角 
@@ -588,52 +588,52 @@ Public Class Form62
         zengw = 0  '全角幅
         zengw2 = 0  '全角幅
         For x1 = 1 To st.Length '全体文字数
-            If Left(st, 1) >= "a" And Left(st, x1) <= "z" Then
-                g3.DrawString(Left(st, 1), fonttype3, Brushes.Black, CSng(xx + zengw), CSng(yy - 6 + 2))
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, x1) <= "z" Then
+                g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, CSng(xx + zengw), CSng(yy - 6 + 2))
+                If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
                     zengw = zengw + 22
                 Else
                     zengw = zengw + 15 'アルファベット
                 End If
                 zengw2 = zengw2 + 1 'アルファベット
-            ElseIf Left(st, 1) = "~" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "~" Then
                 g3.DrawString("3", fonttype2, Brushes.Black, CSng(xx + zengw + 3), CSng(yy))
                 zengw = zengw + 12 '全角 
                 zengw2 = zengw2 + 1 '全角 
 
-            ElseIf Left(st, 1) = "¡" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "¡" Then
                 g3.DrawString("4", fonttype2, Brushes.Black, CSng(xx + zengw + 3), CSng(yy))
                 zengw = zengw + 12 '全角 
                 zengw2 = zengw2 + 1 '全角 
-            ElseIf Left(st, 1) = "Í" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Í" Then
                 g34.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g34.DrawString("(", fonttype1, Brushes.Black, -7, 0)
                 g3.DrawImage(img34, xx + zengw + 5, yy - 12, 50, 200)
                 zengw = zengw + 11 '全角
                 zengw2 = zengw2 + 1 '全角 
-            ElseIf Left(st, 1) = "Ì" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ì" Then
                 g34.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g34.DrawString(")", fonttype1, Brushes.Black, -4, 0)
                 g3.DrawImage(img34, xx + zengw + 3, yy - 12, 50, 200)
                 zengw = zengw + 14 - 5 + 3 '全角
                 zengw2 = zengw2 + 1 '全角 
-            ElseIf Left(st, 1) = "Ú" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ú" Then
                 g34.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g34.DrawString("{", fonttype1, Brushes.Black, -7, 0)
                 g3.DrawImage(img34, xx + zengw + 5, yy - 12, 50, 200)
                 zengw = zengw + 11 '全角
                 zengw2 = zengw2 + 1 '全角 
-            ElseIf Left(st, 1) = "Ù" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ù" Then
                 g34.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g34.DrawString("}", fonttype1, Brushes.Black, -4, 0)
                 g3.DrawImage(img34, xx + zengw + 3, yy - 12, 50, 200)
                 zengw = zengw + 14 - 5 + 3 '全角
                 zengw2 = zengw2 + 1 '全角 
 
-            ElseIf Left(st, 1) = "&" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "&" Then
                 st = st.Remove(0, 1) & "   "
                 zz = st.IndexOf("&")
-                zz1 = Left(st, zz)
+                zz1 = Microsoft.VisualBasic.Left(st, zz)
                 kk = ""
                 For k1 = 1 To zz1.Length + 2
                     kk = kk & " "
@@ -644,10 +644,10 @@ Public Class Form62
                 zengw = zengw + zz1.Length * 16 + 24
                 zengw2 = zengw2 + zz1.Length + 1
                 g3.DrawLine(pen1b, CSng(xx + zengw - zz1.Length * 16), CSng(yy + 1), CSng(xx + zengw), CSng(yy + 1))
-            ElseIf Left(st, 1) = "@" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "@" Then
                 st = st.Remove(0, 1) & "   "
                 zz = st.IndexOf("@")
-                zz1 = Left(st, zz)
+                zz1 = Microsoft.VisualBasic.Left(st, zz)
                 kk = ""
                 For k1 = 1 To zz1.Length + 2
                     kk = kk & " "
@@ -656,10 +656,10 @@ Public Class Form62
                 g3.DrawString(zz1, fonttype1, Brushes.Black, CSng(xx + zengw + 3), CSng(yy))
                 zengw = zengw + zz1.Length * 16
                 zengw2 = zengw2 + zz1.Length
-            ElseIf Left(st, 1) = "¢" Then '⌒
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "¢" Then '⌒
                 st = st.Remove(0, 1) & "   "
                 zz = st.IndexOf("¢")
-                zz1 = Left(st, zz)
+                zz1 = Microsoft.VisualBasic.Left(st, zz)
                 kk = ""
                 For k1 = 1 To zz1.Length + 2
                     kk = kk & " "
@@ -669,30 +669,30 @@ Public Class Form62
                 zengw = zengw + zz1.Length * 16
                 zengw2 = zengw2 + zz1.Length
                 g3.DrawArc(pen1b, zengw - zz1.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
-            ElseIf Left(st, 1) = "Æ" Then '複合数
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then '複合数
                 g3.DrawString("+", fonttype1, Brushes.Black, CSng(xx + zengw + 3), CSng(yy - 2))
                 g3.DrawString("-", fonttype1, Brushes.Black, CSng(xx + zengw + 3), CSng(yy + 8))
                 zengw = zengw + 17 '全角
                 zengw2 = zengw2 + 1
-            ElseIf Left(st, 1) = "^" Then 'べき乗
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "^" Then 'べき乗
                 g3.DrawString("2", fonttype2, Brushes.Black, CSng(xx + zengw + 3), CSng(yy))
                 zengw = zengw + 12 '全角 
                 zengw2 = zengw2 + 1 '全角 
-            ElseIf Left(st, 1) = "Ò" Then 'べき乗
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ò" Then 'べき乗
                 g3.DrawString("2", fonttype2, Brushes.Black, CSng(xx + zengw + 3), CSng(yy - 12))
                 zengw = zengw + 12 '全角 
                 zengw2 = zengw2 + 1 '全角 
-            ElseIf Left(st, 1) = "Ó" Then 'べき乗
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ó" Then 'べき乗
                 g3.DrawString("3", fonttype2, Brushes.Black, CSng(xx + zengw + 3), CSng(yy - 12))
                 zengw = zengw + 12 '全角 
                 zengw2 = zengw2 + 1 '全角 
-            ElseIf Left(st, 1) = "#" Then
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "#" Then
                 st = st.Remove(0, 1) & "  "
                 zz = st.IndexOf("/")
-                zz1 = Left(st, zz)
+                zz1 = Microsoft.VisualBasic.Left(st, zz)
                 st = st.Remove(0, zz + 1) & "                   " & "　  "
                 zz = st.IndexOf("#")
-                zz2 = Left(st, zz)
+                zz2 = Microsoft.VisualBasic.Left(st, zz)
                 st = st.Remove(0, zz) & "                    " & "　 "
 
                 zengw = zengw + 2 '全角
@@ -814,12 +814,12 @@ Public Class Form62
                 End If
 
             Else
-                g3.DrawString(Left(st, 1), fonttype1, Brushes.Black, CSng(xx + zengw), CSng(yy))
-                If Left(st, 1).Length = LenB(Left(st, 1)) Then  '半角
+                g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype1, Brushes.Black, CSng(xx + zengw), CSng(yy))
+                If Microsoft.VisualBasic.Left(st, 1).Length = LenB(Microsoft.VisualBasic.Left(st, 1)) Then  '半角
                     zengw = zengw + 14
                     zengw2 = zengw2 + 1
                 Else
-                    If Left(st, 1) = "°" Then  'や　※　記号では発生
+                    If Microsoft.VisualBasic.Left(st, 1) = "°" Then  'や　※　記号では発生
                         zengw = zengw + 12
                     Else
                         zengw = zengw + 28 '全角 
@@ -912,11 +912,11 @@ Public Class Form62
     End Sub
 
     ''' <summary>
-    ''' The font set comes from Form51's choice and must be in place before any gyou2 call below.
+    ''' The font set comes from Form61's choice and must be in place before any gyou2 call below.
     ''' </summary>
     Private Sub Form62_Load(sender As Object, e As EventArgs) Handles Me.Load
 
-        If Form51.RadioButton1.Checked = True Then '通常
+        If Form61.RadioButton1.Checked = True Then '通常
             fonttype1 = fntb
             fonttype2 = fnttb
             fonttype3 = fntccb   'ボールド

@@ -224,17 +224,17 @@ Public Class Form63
         ' character per pass. Any branch that consumes extra characters must append padding, or st
         ' runs empty and Remove(0, 1) throws.
         For k = 1 To st.Length
-            If Left(st, 1) = "Þ" Then
+            If Microsoft.VisualBasic.Left(st, 1) = "Þ" Then
                 zt = True
             Else
-                If Left(st, 1) = "Ý" Then
+                If Microsoft.VisualBasic.Left(st, 1) = "Ý" Then
                     zt = False
                 Else
                     ' Latin letters use the italic fonttype3 and are raised 4 px.
-                    If Left(st, 1) >= "a" And Left(st, k) < "{" Then
-                        g.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + j, yy - 6 + 2)       '文字の表示
+                    If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, k) < "{" Then
+                        g.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, xx + j, yy - 6 + 2)       '文字の表示
                         ' m and w get 22 px instead of 15 because they are wider.
-                        If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+                        If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
                             j = j + 22
                         Else
                             j = j + 15
@@ -243,7 +243,7 @@ Public Class Form63
                     Else
                         ' Draws a small 3 at the text's own height. Ò and Ó below place their
                         ' digit 12 px higher instead.
-                        If Left(st, 1) = "~" Then
+                        If Microsoft.VisualBasic.Left(st, 1) = "~" Then
                             g.DrawString("3", fonttype2, Brushes.Black, xx + j + 3, yy)
                             j = j + 12
                             i = i + 1
@@ -252,28 +252,28 @@ Public Class Form63
                             ' stretched to 50×200, twice their natural height. The scratch is
                             ' filled white, so the stretched image hides anything drawn earlier in
                             ' that 50×200 area.
-                            If Left(st, 1) = "Í" Then
+                            If Microsoft.VisualBasic.Left(st, 1) = "Í" Then
                                 gk.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                 gk.DrawString("(", fonttype1, Brushes.Black, -7, 0)
                                 g.DrawImage(imgk, xx + j + 5, yy - 12, 50, 200)
                                 j = j + 11
                                 i = i + 1
                             Else
-                                If Left(st, 1) = "Ì" Then
+                                If Microsoft.VisualBasic.Left(st, 1) = "Ì" Then
                                     gk.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                     gk.DrawString(")", fonttype1, Brushes.Black, -4, 0)      '文字の表示 ビー文字（）
                                     g.DrawImage(imgk, xx + j + 3, yy - 12, 50, 200)
                                     j = j + 14 - 5 + 3
                                     i = i + 1
                                 Else
-                                    If Left(st, 1) = "Ú" Then
+                                    If Microsoft.VisualBasic.Left(st, 1) = "Ú" Then
                                         gk.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                         gk.DrawString("{", fonttype1, Brushes.Black, -7, 0)      '文字の表示 ビー文字（｛）
                                         g.DrawImage(imgk, xx + j + 5, yy - 12, 50, 200)
                                         j = j + 11
                                         i = i + 1
                                     Else
-                                        If Left(st, 1) = "Ù" Then
+                                        If Microsoft.VisualBasic.Left(st, 1) = "Ù" Then
                                             gk.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                             gk.DrawString("}", fonttype1, Brushes.Black, -4, 0)      '文字の表示 ビー文字（）
                                             g.DrawImage(imgk, xx + j + 3, yy - 12, 50, 200)
@@ -283,12 +283,12 @@ Public Class Form63
                                             ' "&text&" draws √ followed by the text under an
                                             ' overbar. The closing & must be present: otherwise
                                             ' IndexOf returns -1 and an exception is raised.
-                                            If Left(st, 1) = "&" Then
+                                            If Microsoft.VisualBasic.Left(st, 1) = "&" Then
                                                 ' Drops the opening marker and pads the string; see
                                                 ' the note on the loop count.
                                                 st = st.Remove(0, 1) & "   "
                                                 fc = st.IndexOf("&")
-                                                ta = Left(st, fc)
+                                                ta = Microsoft.VisualBasic.Left(st, fc)
                                                 tb = ""
                                                 For l = 1 To ta.Length + 2
                                                     tb = tb + " "
@@ -314,10 +314,10 @@ Public Class Form63
                                                 ' "@text@" draws the enclosed text as one run at 16
                                                 ' px per character, without the per-character rules
                                                 ' below.
-                                                If Left(st, 1) = "@" Then
+                                                If Microsoft.VisualBasic.Left(st, 1) = "@" Then
                                                     st = st.Remove(0, 1) & "   "
                                                     fc = st.IndexOf("@")
-                                                    ta = Left(st, fc)
+                                                    ta = Microsoft.VisualBasic.Left(st, fc)
                                                     tb = ""
                                                     For l = 1 To ta.Length + 2
                                                         tb = tb + " "
@@ -329,10 +329,10 @@ Public Class Form63
                                                 Else
                                                     ' "¢text¢" works like @ and adds an arc over the
                                                     ' text.
-                                                    If Left(st, 1) = "¢" Then
+                                                    If Microsoft.VisualBasic.Left(st, 1) = "¢" Then
                                                         st = st.Remove(0, 1) & "   "
                                                         fc = st.IndexOf("¢")
-                                                        ta = Left(st, fc)
+                                                        ta = Microsoft.VisualBasic.Left(st, fc)
                                                         tb = ""
                                                         For l = 1 To ta.Length + 2
                                                             tb = tb + " "
@@ -348,23 +348,23 @@ Public Class Form63
                                                     Else
                                                         ' Stacks + over - to form ±. It is 17 px wide but
                                                         ' counts as one unit.
-                                                        If Left(st, 1) = "Æ" Then               '文字の表示 
+                                                        If Microsoft.VisualBasic.Left(st, 1) = "Æ" Then               '文字の表示 
                                                             g.DrawString("+", fonttype1, Brushes.Black, xx + j + 3, yy - 2)
                                                             g.DrawString("-", fonttype1, Brushes.Black, xx + j + 3, yy + 8)
                                                             j = j + 17
                                                             i = i + 1
                                                         Else
-                                                            If Left(st, 1) = "^" Then
+                                                            If Microsoft.VisualBasic.Left(st, 1) = "^" Then
                                                                 g.DrawString("2", fonttype2, Brushes.Black, xx + j + 3, yy)
                                                                 j = j + 12
                                                                 i = i + 1
                                                             Else
-                                                                If Left(st, 1) = "Ò" Then
+                                                                If Microsoft.VisualBasic.Left(st, 1) = "Ò" Then
                                                                     g.DrawString("2", fonttype2, Brushes.Black, xx + j + 3, yy - 12)
                                                                     j = j + 12
                                                                     i = i + 1
                                                                 Else
-                                                                    If Left(st, 1) = "Ó" Then
+                                                                    If Microsoft.VisualBasic.Left(st, 1) = "Ó" Then
                                                                         g.DrawString("3", fonttype2, Brushes.Black, xx + j + 3, yy - 12)
                                                                         j = j + 12
                                                                         i = i + 1
@@ -373,15 +373,15 @@ Public Class Form63
                                                                         ' denominator b. Both the / and the closing # must
                                                                         ' be present, since a missing one makes IndexOf
                                                                         ' return -1 and the Remove calls throw.
-                                                                        If Left(st, 1) = "#" Then
+                                                                        If Microsoft.VisualBasic.Left(st, 1) = "#" Then
                                                                             st = st.Remove(0, 1) & "  "
                                                                             ish = st.IndexOf("/")
-                                                                            a = Left(st, ish)
+                                                                            a = Microsoft.VisualBasic.Left(st, ish)
                                                                             ' Long fixed padding replaces the characters taken
                                                                             ' for a and b, as the loop count requires.
                                                                             st = st.Remove(0, ish + 1) + "                   　  "
                                                                             ish = st.IndexOf("#")
-                                                                            b = Left(st, ish)
+                                                                            b = Microsoft.VisualBasic.Left(st, ish)
                                                                             st = st.Remove(0, ish) + "                    　 "
                                                                             j = j + 2
                                                                             ' A zero numerator is drawn as a single 0 with no
@@ -593,18 +593,18 @@ Public Class Form63
                                                                         Else
                                                                             ' Any other character is drawn as is, and its
                                                                             ' advance depends on its Shift_JIS width.
-                                                                            g.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + j, yy)
+                                                                            g.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype1, Brushes.Black, xx + j, yy)
                                                                             ' A single-byte character advances 14 px and counts
                                                                             ' 1 unit. A double-byte character advances 28 px and
                                                                             ' counts 2 units.
-                                                                            If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                                                                            If Microsoft.VisualBasic.Left(st, 1).Length = LenB(Microsoft.VisualBasic.Left(st, 1)) Then
                                                                                 j = j + (14)
                                                                                 i = i + 1
                                                                             Else
                                                                                 ' ° is double-byte in Shift_JIS but narrow when
                                                                                 ' drawn, so it advances only 12 px while still
                                                                                 ' counting 2 units.
-                                                                                If Left(st, 1) = "°" Then
+                                                                                If Microsoft.VisualBasic.Left(st, 1) = "°" Then
                                                                                     j = j + 12
                                                                                 Else
                                                                                     j = j + 28
@@ -666,52 +666,52 @@ Public Class Form63
 
         ' Same fixed iteration count and padding rule as in gyou2.
         For k = 1 To st.Length
-            If Left(st, 1) >= "a" And Left(st, 1) <= "z" Then
-                g3.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + j, yy - 6 + 2)       '文字の表示
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, 1) <= "z" Then
+                g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, xx + j, yy - 6 + 2)       '文字の表示
+                If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
                     j = j + 22
                 Else
                     j = j + 15
                 End If
                 i = i + 1
             Else
-                If Left(st, 1) = "~" Then
+                If Microsoft.VisualBasic.Left(st, 1) = "~" Then
                     g3.DrawString("3", fonttype2, Brushes.Black, xx + j + 3, yy)
                     j = j + 12
                     i = i + 1
                 Else
-                    If Left(st, 1) = "Í" Then
+                    If Microsoft.VisualBasic.Left(st, 1) = "Í" Then
                         g.FillRectangle(Brushes.White, 0, 0, 50, 100)
                         g.DrawString("(", fonttype1, Brushes.Black, -7, 0)
                         g3.DrawImage(img, xx + j + 5, yy - 12, 50, 200)
                         j = j + 11
                         i = i + 1
                     Else
-                        If Left(st, 1) = "Ì" Then
+                        If Microsoft.VisualBasic.Left(st, 1) = "Ì" Then
                             g.FillRectangle(Brushes.White, 0, 0, 50, 100)
                             g.DrawString(")", fonttype1, Brushes.Black, -4, 0)      '文字の表示 ビー文字（）
                             g3.DrawImage(img, xx + j + 3, yy - 12, 50, 200)
                             j = j + 14 - 5 + 3
                             i = i + 1
                         Else
-                            If Left(st, 1) = "Ú" Then
+                            If Microsoft.VisualBasic.Left(st, 1) = "Ú" Then
                                 g.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                 g.DrawString("{", fonttype1, Brushes.Black, -7, 0)      '文字の表示 ビー文字（｛）
                                 g3.DrawImage(img, xx + j + 5, yy - 12, 50, 200)
                                 j = j + 11
                                 i = i + 1
                             Else
-                                If Left(st, 1) = "Ù" Then
+                                If Microsoft.VisualBasic.Left(st, 1) = "Ù" Then
                                     g.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                     g.DrawString("}", fonttype1, Brushes.Black, -4, 0)      '文字の表示 ビー文字（）
                                     g3.DrawImage(img, xx + j + 3, yy - 12, 50, 200)
                                     j = j + 14 - 5 + 3
                                     i = i + 1
                                 Else
-                                    If Left(st, 1) = "&" Then
+                                    If Microsoft.VisualBasic.Left(st, 1) = "&" Then
                                         st = st.Remove(0, 1) & "   "
                                         fc = st.IndexOf("&")
-                                        ta = Left(st, fc)
+                                        ta = Microsoft.VisualBasic.Left(st, fc)
                                         tb = ""
                                         For l = 1 To ta.Length + 2
                                             tb = tb + " "
@@ -724,10 +724,10 @@ Public Class Form63
 
                                         g3.DrawLine(pen1b, xx + j - (ta.Length * 16), yy + 1, xx + j, yy + 1)
                                     Else
-                                        If Left(st, 1) = "@" Then
+                                        If Microsoft.VisualBasic.Left(st, 1) = "@" Then
                                             st = st.Remove(0, 1) & "   "
                                             fc = st.IndexOf("@")
-                                            ta = Left(st, fc)
+                                            ta = Microsoft.VisualBasic.Left(st, fc)
                                             tb = ""
                                             For l = 1 To ta.Length + 2
                                                 tb = tb + " "
@@ -737,10 +737,10 @@ Public Class Form63
                                             j = j + (ta.Length * 16)
                                             i = i + ta.Length
                                         Else
-                                            If Left(st, 1) = "¢" Then
+                                            If Microsoft.VisualBasic.Left(st, 1) = "¢" Then
                                                 st = st.Remove(0, 1) & "   "
                                                 fc = st.IndexOf("¢")
-                                                ta = Left(st, fc)
+                                                ta = Microsoft.VisualBasic.Left(st, fc)
                                                 tb = ""
                                                 For l = 1 To ta.Length + 2
                                                     tb = tb + " "
@@ -751,36 +751,36 @@ Public Class Form63
                                                 i = i + ta.Length
                                                 g3.DrawArc(pen1b, j - (ta.Length * 8) - 8, yy - 2, 24, 10, 185, 170)
                                             Else
-                                                If Left(st, 1) = "Æ" Then               '文字の表示 
+                                                If Microsoft.VisualBasic.Left(st, 1) = "Æ" Then               '文字の表示 
                                                     g3.DrawString("+", fonttype1, Brushes.Black, xx + j + 3, yy - 2)
                                                     g3.DrawString("-", fonttype1, Brushes.Black, xx + j + 3, yy + 8)
                                                     j = j + 17
                                                     i = i + 1
                                                 Else
-                                                    If Left(st, 1) = "^" Then
+                                                    If Microsoft.VisualBasic.Left(st, 1) = "^" Then
                                                         g3.DrawString("2", fonttype2, Brushes.Black, xx + j + 3, yy)
                                                         j = j + 12
                                                         i = i + 1
                                                     Else
-                                                        If Left(st, 1) = "Ò" Then
+                                                        If Microsoft.VisualBasic.Left(st, 1) = "Ò" Then
                                                             g3.DrawString("2", fonttype2, Brushes.Black, xx + j + 3, yy - 12)
                                                             j = j + 12
                                                             i = i + 1
                                                         Else
-                                                            If Left(st, 1) = "Ó" Then
+                                                            If Microsoft.VisualBasic.Left(st, 1) = "Ó" Then
                                                                 g3.DrawString("3", fonttype2, Brushes.Black, xx + j + 3, yy - 12)
                                                                 j = j + 12
                                                                 i = i + 1
                                                             Else
                                                                 ' Fraction parsing follows gyou2, including the need
                                                                 ' for both the / and the closing #.
-                                                                If Left(st, 1) = "#" Then
+                                                                If Microsoft.VisualBasic.Left(st, 1) = "#" Then
                                                                     st = st.Remove(0, 1) & "  "
                                                                     ish = st.IndexOf("/")
-                                                                    a = Left(st, ish)
+                                                                    a = Microsoft.VisualBasic.Left(st, ish)
                                                                     st = st.Remove(0, ish + 1) + "                   　  "
                                                                     ish = st.IndexOf("#")
-                                                                    b = Left(st, ish)
+                                                                    b = Microsoft.VisualBasic.Left(st, ish)
                                                                     st = st.Remove(0, ish) + "                    　 "
                                                                     j = j + 2
                                                                     If a = "0" Then
@@ -919,12 +919,12 @@ Public Class Form63
                                                                         End If
                                                                     End If
                                                                 Else
-                                                                    g3.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + j, yy)
-                                                                    If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                                                                    g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype1, Brushes.Black, xx + j, yy)
+                                                                    If Microsoft.VisualBasic.Left(st, 1).Length = LenB(Microsoft.VisualBasic.Left(st, 1)) Then
                                                                         j = j + (14)
                                                                         i = i + 1
                                                                     Else
-                                                                        If Left(st, 1) = "°" Then
+                                                                        If Microsoft.VisualBasic.Left(st, 1) = "°" Then
                                                                             j = j + 12
                                                                         Else
                                                                             j = j + 28

@@ -1,0 +1,1167 @@
+Public Class Form61
+    Public canvas As New Bitmap(1300, 1935)
+    Public gc As Graphics = Graphics.FromImage(canvas)
+    Public kotacan1 As Bitmap = New Bitmap(600, 600)
+    Dim gc1 As Graphics = Graphics.FromImage(kotacan1)
+    Public g4can1 As Bitmap = New Bitmap(600, 50)
+    Dim g4c1 As Graphics = Graphics.FromImage(g4can1)
+
+    Dim img As New Bitmap(1300, 600)
+    Dim g As Graphics = Graphics.FromImage(img)
+    Dim img2 As New Bitmap(600, 600)
+    Dim g2 As Graphics = Graphics.FromImage(img2)
+    Dim img3 As New Bitmap(300, 600)
+    Dim g3 As Graphics = Graphics.FromImage(img3)
+    Dim img4 As New Bitmap(600, 600)
+    Dim g4 As Graphics = Graphics.FromImage(img4)
+
+    Dim pic As New Bitmap(600, 600)
+    Dim pg As Graphics = Graphics.FromImage(pic)
+
+    Dim fntcm As New Font("Times New Roman", 23)
+    Dim fnts As New Font("ＭＳ Ｐ明朝", 16)
+    Dim fnt As New Font("ＭＳ 明朝", 20)
+    Dim fntn As New Font("ＭＳ 明朝", 20, FontStyle.Bold)
+    Dim fnti As New Font("ＭＳ 明朝", 20, FontStyle.Italic)
+    Dim fntc As New Font("Times New Roman", 26)
+    Dim fntcc As New Font("Times New Roman", 22, FontStyle.Italic)
+    Dim fntg As New Font("ＭＳ 明朝", 16)
+    Dim fntgi As New Font("ＭＳ 明朝", 16, FontStyle.Italic)
+    Dim fntge As New Font("Times New Roman", 16, FontStyle.Italic)
+    Dim fnt1 As New Font("ＭＳ Ｐゴシック", 20)
+    Dim fntt As New Font("ＭＳ Ｐゴシック", 12)
+    Dim fnte As New Font("Times New Roman", 32, FontStyle.Italic)
+
+    Dim pen1b As New Pen(Color.Black, 1)
+    Dim pen2b As New Pen(Color.Black, 2)
+    Dim pen3b As New Pen(Color.Black, 3)
+    Dim pen4b As New Pen(Color.Black, 4)
+    Dim hpen As New Pen(Color.Black, 1)
+    Dim npen As New Pen(Color.Black, 1)
+    Dim pen1r As New Pen(Color.Red, 1)
+
+    Dim rnd As New Random
+
+    ''' <summary>
+    ''' mondai and monkotas are indexed by 10 × part + variant: 1–6 hold headings, and 11–16, 21–26
+    ''' and 31–36 hold the texts and answers of (1)–(3). monst and mkota use indexes 1–4, and itist
+    ''' uses 1–7.
+    ''' </summary>
+    Public moniti(100) As Integer
+    Public monkotas(100) As String
+    Public mondai(120) As String
+    Public monnum As Integer
+    Public dai As String
+    Public kota As String
+    Public dai1 As String
+    Public dai2 As String
+    Public zan1 As String
+    Public zan2 As String
+    Public za(100) As String
+    Public mkota(4) As String
+    Public monst(4) As String
+    Public itist(8) As Integer
+
+    ''' <summary>
+    ''' gyou2 and gyou23 compare this with Length to tell half-width from full-width characters.
+    ''' </summary>
+    Public Shared Function LenB(ByVal stTarget As String) As Integer
+        Return System.Text.Encoding.GetEncoding("Shift_JIS").GetByteCount(stTarget)
+        '日本語=2, 半角英数=1
+    End Function
+
+    ''' <summary>
+    ''' Draws st into the question image g from (xx, yy), with rows 40 px apart. su is the row width
+    ''' in full-width characters. A row breaks once count reaches su*2 half-width units or the pen
+    ''' offset i passes 27*su px; for example, su = 18 breaks at 36 units or 486 px. gyou23 repeats
+    ''' this logic for g3, so a markup change has to be made in both.
+    ''' </summary>
+    Sub gyou2(xx As Integer, yy As Integer, st As String, su As Integer)
+        Dim img As New Bitmap(50, 100)
+        Dim ig As Graphics = Graphics.FromImage(img)
+        Dim i As Integer
+        Dim len, pos As Integer
+        Dim bun, ss, ss1, ss2, ss3 As String
+        Dim y, x As Integer
+        Dim ppos As Integer
+        Dim moveset As Boolean = False
+        Dim lastx, frs, k, imax, overh, xr, len1, xhihuku, hcount As Integer
+        Dim s1, s2, s3, s4 As String
+        Dim shita, count, ccount, ss4, max As Integer
+        Dim ccount2, comi1max, comi1, imax2 As Integer
+
+        y = 40
+        yy += 12
+        i = 0
+        count = 0
+        ' The loop runs a fixed ln times and every pass drops the first character of st. Branches
+        ' that consume a whole &, @, ¢ or # group append spaces so st never runs empty before the
+        ' last pass; String.Remove(0, 1) on an empty string throws ArgumentOutOfRangeException.
+        Dim ln As Integer = st.Length
+        For ii As Integer = 1 To ln
+            ' Þ sets moveset and Ý clears it. While it is set, plain denominator characters of
+            ' later fractions are drawn 4 px lower. The flag lasts for the whole call, so a
+            ' denominator root also lowers every later denominator.
+            If Microsoft.VisualBasic.Left(st, 1) = "Þ" Then
+                moveset = True
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ý" Then
+                moveset = False
+            ElseIf Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, ii) < "{" Then
+                g.DrawString(Microsoft.VisualBasic.Left(st, 1), fntcc, Brushes.Black, xx + i, yy - 6 + 2)
+                If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
+                    i = i + 22
+                Else
+                    i = i + 15
+                End If
+                count = count + 1
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "~" Then
+                g.DrawString("3", fntt, Brushes.Black, xx + i + 3, yy)
+                i = i + 12
+                count = count + 1
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "¡" Then
+                g.DrawString("4", fntt, Brushes.Black, xx + i + 3, yy)
+                i = i + 12
+                count = count + 1
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Í" Then
+                ' Bracket markers draw one glyph into the 50×100 scratch image and stretch it to
+                ' 50×200, doubling its height. The scratch image is opaque white, so the stretched
+                ' box paints over anything already drawn in that area; characters drawn afterwards
+                ' stay visible.
+                ig.FillRectangle(Brushes.White, 0, 0, 50, 100)
+                ig.DrawString("(", fnt, Brushes.Black, -7, 0)
+                g.DrawImage(img, xx + i + 5, yy - 12, 50, 200)
+                i = i + 11
+                count = count + 1
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ì" Then
+                ig.FillRectangle(Brushes.White, 0, 0, 50, 100)
+                ig.DrawString(")", fnt, Brushes.Black, -4, 0)
+                g.DrawImage(img, xx + i + 3, yy - 12, 50, 200)
+                i = i + 14 - 5 + 3
+                count = count + 1
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ú" Then
+                ig.FillRectangle(Brushes.White, 0, 0, 50, 100)
+                ig.DrawString("{", fnt, Brushes.Black, -7, 0)
+                g.DrawImage(img, xx + i + 5, yy - 12, 50, 200)
+                i = i + 11
+                count = count + 1
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ù" Then
+                ig.FillRectangle(Brushes.White, 0, 0, 50, 100)
+                ig.DrawString("}", fnt, Brushes.Black, -4, 0)
+                g.DrawImage(img, xx + i + 3, yy - 12, 50, 200)
+                i = i + 14 - 5 + 3
+                count = count + 1
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "&" Then
+                st = st.Remove(0, 1) + "   "
+                ppos = st.IndexOf("&")
+                ' Without a closing &, ppos is -1, and Left with a negative length throws
+                ' ArgumentException.
+                ss = Microsoft.VisualBasic.Left(st, ppos)
+                ss1 = ""
+                For ks As Integer = 1 To ss.Length + 2
+                    ss1 = ss1 + " "
+                Next
+                ' This leaves the closing & at the front of st, where the Remove at the end of the
+                ' pass drops it.
+                st = st.Remove(0, ppos) + ss1
+                g.DrawString("√", fnt, Brushes.Black, xx + i + 3, yy)
+                g.DrawString(ss, fnt, Brushes.Black, xx + i + 3 + 19, yy)
+                i = i + ss.Length * 16 + 24
+                count = count + ss.Length + 1
+                g.DrawLine(pen1b, xx + i - ss.Length * 16, yy + 1, xx + i, yy + 1)
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "@" Then
+                st = st.Remove(0, 1) + "   "
+                ppos = st.IndexOf("@")
+                ss = Microsoft.VisualBasic.Left(st, ppos)
+                ss1 = ""
+                For ks As Integer = 1 To ss.Length + 2
+                    ss1 = ss1 + " "
+                Next
+                st = st.Remove(0, ppos) + ss1
+                g.DrawString(ss, fnt, Brushes.Black, xx + i + 3, yy)
+                i = i + ss.Length * 16
+                count = count + ss.Length
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "¢" Then
+                st = st.Remove(0, 1) + "   "
+                ppos = st.IndexOf("¢")
+                ss = Microsoft.VisualBasic.Left(st, ppos)
+                ss1 = ""
+                For ks As Integer = 1 To ss.Length + 2
+                    ss1 = ss1 + " "
+                Next
+                st = st.Remove(0, ppos) + ss1
+                g.DrawString(ss, fnt, Brushes.Black, xx + i + 3, yy)
+                i = i + ss.Length * 16
+                count = count + ss.Length
+                g.DrawArc(pen1b, i - ss.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then
+                g.DrawString("+", fnt, Brushes.Black, xx + i + 3, yy - 2)
+                g.DrawString("-", fnt, Brushes.Black, xx + i + 3, yy + 8)
+                i = i + 17
+                count = count + 1
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "^" Then
+                g.DrawString("2", fntt, Brushes.Black, xx + i + 3, yy)
+                i = i + 12
+                count = count + 1
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ò" Then
+                g.DrawString("2", fntt, Brushes.Black, xx + i + 3, yy - 12)
+                i = i + 12
+                count = count + 1
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ó" Then
+                g.DrawString("3", fntt, Brushes.Black, xx + i + 3, yy - 12)
+                i = i + 12
+                count = count + 1
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "#" Then
+                st = st.Remove(0, 1) + "  "
+                pos = st.IndexOf("/")
+                ss1 = Microsoft.VisualBasic.Left(st, pos)
+                st = st.Remove(0, pos + 1) + "                   　  "
+                pos = st.IndexOf("#")
+                ss2 = Microsoft.VisualBasic.Left(st, pos)
+                st = st.Remove(0, pos) + "                    　 "
+                i = i + 2
+                ' A numerator of "0" is drawn as a plain 0, and a denominator of "1" as the
+                ' numerator alone.
+                If ss1 = "0" Then
+                    g.DrawString("0", fnt, Brushes.Black, xx + i, yy)
+                    i = i + 15
+                    count = count + 1
+                Else
+                    If ss2 = "1" Then
+                        g.DrawString(ss1, fnt, Brushes.Black, xx + i, yy)
+                        i = i + ss1.Length * 15
+                        count = count + ss1.ToString.Length
+                    Else
+                        ' Stacked fraction: the numerator row sits at yy-12, the denominator 23 px
+                        ' lower, and the bar between them. xhihuku shifts the shorter part right
+                        ' by 7 px per character of length difference, which centres it. For
+                        ' example, 1/12 moves the numerator 7 px.
+                        If ss1.ToString.Length < ss2.ToString.Length Then
+                            xhihuku = (ss2.ToString.Length - ss1.ToString.Length) * 7
+                            x = xx + i + 5
+                            lastx = 0
+                            frs = 0
+                            k = 0
+                            overh = 0
+                            imax = 0
+                            For j As Integer = 0 To ss1.Length - 1
+                                If ss1.Substring(j, 1) = "√" Then
+                                    g.DrawString("√", fnt, Brushes.Black, x + xhihuku, yy - 12)
+                                    frs = x + 15 + 5
+                                    x = x + 15 + 2
+                                    lastx = 6
+                                    overh = 2
+                                    xr = x
+                                    len1 = ss1.Length - ss1.IndexOf("√")
+                                ElseIf ss1.Substring(j, 1) = "Æ" Then
+                                    g.DrawString("+", fnt, Brushes.Black, x + xhihuku, yy - 14)
+                                    g.DrawString("-", fnt, Brushes.Black, x + xhihuku, yy - 4)
+                                    x = x + 14
+                                Else
+                                    If ss1.Substring(j, 1) = "^" Then
+                                        g.DrawString("2", fntt, Brushes.Black, x + xhihuku + 4, yy - 12)
+                                        x = x + 10
+                                    Else
+                                        If ss1.Substring(j, 1) >= "a" And ss1.Substring(j, 1) <= "z" Then
+                                            g.DrawString(ss1.Substring(j, 1), fntcc, Brushes.Black, x + xhihuku, yy - 12 - 5 + 2)
+                                        Else
+                                            g.DrawString(ss1.Substring(j, 1), fnt, Brushes.Black, x + xhihuku, yy - 12)
+                                        End If
+                                        x = x + 14
+                                    End If
+                                End If
+                                ' Once a root has been seen, each later + or - sets imax just
+                                ' before it, marking where the root's overline ends.
+                                If lastx = 6 Then
+                                    If ss1.Substring(j, 1) = "+" Or ss1.Substring(j, 1) = "-" Then
+                                        imax = x + 5 - 14
+                                    End If
+                                End If
+                            Next
+                            If ss1.IndexOf("√") > 0 Then
+                                g.DrawLine(pen1b, xr + xhihuku, yy - 11, xr + xhihuku + 15 * len1 - 7, yy - 11)
+                            End If
+                            shita = 23
+                            For ck As Integer = 0 To ss2.Length - 1
+                                If ss2.Substring(ck, 1) >= "a" And ss2.Substring(ck, 1) <= "z" Then
+                                    g.DrawString(ss2.Substring(ck, 1), fntcc, Brushes.Black, xx + i + 5 + 15 * ck, shita + yy - 12 - 5 + 2)
+                                Else
+                                    If ss2.Substring(ck, 1) = "^" Then
+                                        g.DrawString("2", fntt, Brushes.Black, xx + i + 5 + 15 * ck, shita + yy - 12 + 2)
+                                    ElseIf ss2.Substring(ck, 1) = "ß" Then
+                                        g.DrawString("√", fnt, Brushes.Black, xx + i + 5 + 15 * ck, shita + yy - 8)
+                                        moveset = True
+                                        g.DrawLine(pen1b, xx + i + 15 + 15 * (ck + 1), shita + 2 + yy - 9, xx + i + 15 + 15 * (ck + 1) + 10, shita + 2 + yy - 9)
+                                    ElseIf ss2.Substring(ck, 1) = "á" Then
+                                        g.DrawString("√", fnt, Brushes.Black, xx + i + 5 + 15 * ck, shita + yy - 8)
+                                        moveset = True
+                                        g.DrawLine(pen1b, xx + i + 15 + 15 * (ck + 1), shita + 2 + yy - 9, xx + i + 15 + 15 * (ck + 1) + 25, shita + 2 + yy - 9)
+                                    Else
+                                        If moveset = False Then
+                                            g.DrawString(ss2.Substring(ck, 1), fnt, Brushes.Black, xx + i + 5 + 15 * ck, shita + yy - 12)
+                                            g.DrawString(ss2.Substring(ck, 1), fnt, Brushes.Black, xx + i + 5 + 15 * ck, shita + yy - 12)
+                                        Else
+                                            g.DrawString(ss2.Substring(ck, 1), fnt, Brushes.Black, xx + i + 5 + 15 * ck, shita + yy - 8)
+                                        End If
+                                    End If
+                                End If
+                            Next
+                            ' When the denominator is longer, the bar is 13 px per denominator
+                            ' character plus 18. For example, a two-digit denominator gives max =
+                            ' 31, a 39 px bar, and an advance of 43.
+                            max = ss2.ToString.Length * 13 + 5
+                            g.DrawLine(pen1b, xx + i + 5, shita + 2 + yy - 12, xx + i + max + 13, shita + 2 + yy - 12)
+                            i = i + max + 7 + 5
+                            count = count + ss2.ToString.Length + 1
+                        Else
+                            xhihuku = (ss1.ToString.Length - ss2.ToString.Length) * 7
+                            x = xx + i + 5
+                            lastx = 0
+                            frs = 0
+                            k = 0
+                            overh = 0
+                            imax = 0
+                            For j As Integer = 0 To ss1.Length - 1
+                                If ss1.Substring(j, 1) = "√" Then
+                                    g.DrawString("√", fnt, Brushes.Black, x, yy - 12)
+                                    frs = x + 15 + 5
+                                    x = x + 15 + 2
+                                    lastx = 6
+                                    overh = 2
+                                ElseIf ss1.Substring(j, 1) = "Æ" Then
+                                    g.DrawString("+", fnt, Brushes.Black, x, yy - 14)
+                                    g.DrawString("-", fnt, Brushes.Black, x, yy - 4)
+                                    x = x + 14
+                                Else
+                                    If ss1.Substring(j, 1) = "^" Then
+                                        g.DrawString("2", fntt, Brushes.Black, x + 4, yy - 12)
+                                        x = x + 10
+                                    Else
+                                        If ss1.Substring(j, 1) >= "a" And ss1.Substring(j, 1) <= "z" Then
+                                            g.DrawString(ss1.Substring(j, 1), fntcc, Brushes.Black, x, yy - 12 - 5)
+                                        Else
+                                            g.DrawString(ss1.Substring(j, 1), fnt, Brushes.Black, x, yy - 12)
+                                        End If
+                                        x = x + 14
+                                    End If
+                                End If
+                                If lastx = 6 Then
+                                    If ss1.Substring(j, 1) = "+" Or ss1.Substring(j, 1) = "-" Then
+                                        imax = x + 5 - 14
+                                    End If
+                                End If
+                            Next
+                            ' When the numerator holds a root, the overline runs from frs to the
+                            ' end of the numerator. If a + or - followed the root, it stops at
+                            ' imax instead. For example, √5+1 puts the bar over 5 alone.
+                            If lastx = 6 Then
+                                overh = x + 5
+                                If overh > imax And imax > 0 Then
+                                    g.DrawLine(pen1b, frs, yy - 11, imax, yy - 11)
+                                Else
+                                    g.DrawLine(pen1b, frs, yy - 11, overh, yy - 11)
+                                End If
+                            End If
+                            shita = 23
+                            For ck As Integer = 0 To ss2.Length - 1
+                                If ss2.Substring(ck, 1) >= "a" And ss2.Substring(ck, 1) <= "z" Then
+                                    g.DrawString(ss2.Substring(ck, 1), fntcc, Brushes.Black, xx + i + 5 + xhihuku + overh + 15 * ck, shita + yy - 12 - 5 + 2)
+                                Else
+                                    If ss2.Substring(ck, 1) = "^" Then
+                                        g.DrawString("2", fntt, Brushes.Black, xx + i + 5 + xhihuku + overh + 15 * ck, shita + yy - 12 + 2)
+                                    ElseIf ss2.Substring(ck, 1) = "ß" Then
+                                        g.DrawString("√", fnt, Brushes.Black, xx + i + 5 + xhihuku + overh + 15 * ck, shita + yy - 8)
+                                        moveset = True
+                                        g.DrawLine(pen1b, xx + i + 15 + xhihuku + overh + 15 * (ck + 1), shita + 2 + yy - 9, xx + i + 15 + xhihuku + overh + 15 * (ck + 1) + 10, shita + 2 + yy - 9)
+                                    ElseIf ss2.Substring(ck, 1) = "á" Then
+                                        g.DrawString("√", fnt, Brushes.Black, xx + i + 5 + xhihuku + overh + 15 * ck, shita + yy - 8)
+                                        moveset = True
+                                        g.DrawLine(pen1b, xx + i + 15 + xhihuku + overh + 15 * (ck + 1), shita + 2 + yy - 9, xx + i + 15 + xhihuku + overh + 15 * (ck + 1) + 25, shita + 2 + yy - 9)
+                                    Else
+                                        If moveset = False Then
+                                            g.DrawString(ss2.Substring(ck, 1), fnt, Brushes.Black, xx + i + 5 + xhihuku + overh + 15 * ck, shita + yy - 12)
+                                        Else
+                                            g.DrawString(ss2.Substring(ck, 1), fnt, Brushes.Black, xx + i + 5 + xhihuku + overh + 15 * ck, shita + yy - 8)
+                                        End If
+                                    End If
+                                End If
+                            Next
+                            ' When the numerator is at least as long, the bar is 14 px per
+                            ' numerator character plus 7, widened by lastx when a root is present.
+                            ' For example, 12/5 gives max = 33 and a 35 px bar.
+                            max = ss1.ToString.Length * 14 + 5
+                            g.DrawLine(pen1b, xx + i + 5, shita + 2 + yy - 12, xx + i + max + 7 + lastx, shita + 2 + yy - 12)
+                            i = i + max + 7 + 5 + lastx - 5
+                            count = count + ss1.ToString.Length + 1
+                        End If
+                    End If
+                End If
+            Else
+                ' Any other character: LenB equals Length for half-width characters, which advance
+                ' 14 px and count one unit. Full-width characters advance 28 px and count two. °
+                ' reaches the two-byte branch but is narrow, so it advances only 12 px.
+                g.DrawString(Microsoft.VisualBasic.Left(st, 1), fnt, Brushes.Black, xx + i, yy)
+                If Microsoft.VisualBasic.Left(st, 1).Length = LenB(Microsoft.VisualBasic.Left(st, 1)) Then
+                    i = i + 14
+                    count = count + 1
+
+                Else
+                    If Microsoft.VisualBasic.Left(st, 1) = "°" Then
+                        i = i + 12
+                    Else
+                        i = i + 28
+                    End If
+                    count = count + 2
+                End If
+            End If
+            ' Rows break after the current token. A following 。, ，, comma or ｡ is drawn at the end
+            ' of this row instead of starting the next one. st gets one space for the character
+            ' removed, so the pass count still lines up.
+            If count >= (su * 2) Or i > (27 * su) Then
+                If Mid(st, 2, 1) = "。" Or Mid(st, 2, 1) = "，" Or Mid(st, 2, 1) = "," Or Mid(st, 2, 1) = "｡" Then
+                    g.DrawString(Mid(st, 2, 1), fnt, Brushes.Black, xx + i, yy)
+                    st = st + " "
+                    st = st.Remove(0, 1)
+                End If
+                lastx = i
+                count = 0
+                yy = yy + y
+                i = 0
+            End If
+            st = st.Remove(0, 1)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Applies the same layout rules as gyou2 but draws into g3, the answer image. It has no Þ, Ý,
+    ''' ß or á handling, so those characters are drawn as ordinary text here.
+    ''' </summary>
+    Sub gyou23(xx As Integer, yy As Integer, st As String, su As Integer)
+        Dim img As New Bitmap(50, 100)
+        Dim ig As Graphics = Graphics.FromImage(img)
+        Dim len, pos As Integer
+        Dim bun, ss, ss1, ss2, ss3 As String
+        Dim y, x As Integer
+        Dim ppos As Integer
+        Dim lastx, frs, k, imax, overh, xr, len1, xhihuku, hcount As Integer
+        Dim s1, s2, s3, s4 As String
+        Dim shita, count, ccount, ss4, max As Integer
+        Dim ccount2, comi1max, comi1, imax2 As Integer
+
+        y = 40
+        yy += 12
+        Dim i As Integer = 0
+        count = 0
+        For ii As Integer = 1 To st.Length
+            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, ii) < "{" Then
+                g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fntcc, Brushes.Black, xx + i, yy - 6 + 2)
+                If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
+                    i = i + 22
+                Else
+                    i = i + 15
+                End If
+                count = count + 1
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "~" Then
+                g3.DrawString("3", fntt, Brushes.Black, xx + i + 3, yy)
+                i = i + 12
+                count = count + 1
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "¡" Then
+                g3.DrawString("4", fntt, Brushes.Black, xx + i + 3, yy)
+                i = i + 12
+                count = count + 1
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Í" Then
+                ig.FillRectangle(Brushes.White, 0, 0, 50, 100)
+                ig.DrawString("(", fnt, Brushes.Black, -7, 0)
+                g3.DrawImage(img, xx + i + 5, yy - 12, 50, 200)
+                i = i + 11
+                count = count + 1
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ì" Then
+                ig.FillRectangle(Brushes.White, 0, 0, 50, 100)
+                ig.DrawString(")", fnt, Brushes.Black, -4, 0)
+                g3.DrawImage(img, xx + i + 3, yy - 12, 50, 200)
+                i = i + 14 - 5 + 3
+                count = count + 1
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ú" Then
+                ig.FillRectangle(Brushes.White, 0, 0, 50, 100)
+                ig.DrawString("{", fnt, Brushes.Black, -7, 0)
+                g3.DrawImage(img, xx + i + 5, yy - 12, 50, 200)
+                i = i + 11
+                count = count + 1
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ù" Then
+                ig.FillRectangle(Brushes.White, 0, 0, 50, 100)
+                ig.DrawString("}", fnt, Brushes.Black, -4, 0)
+                g3.DrawImage(img, xx + i + 3, yy - 12, 50, 200)
+                i = i + 14 - 5 + 3
+                count = count + 1
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "&" Then
+                st = st.Remove(0, 1) + "   "
+                ppos = st.IndexOf("&")
+                ss = Microsoft.VisualBasic.Left(st, ppos)
+                ss1 = ""
+                For ks As Integer = 1 To ss.Length + 2
+                    ss1 = ss1 + " "
+                Next
+                st = st.Remove(0, ppos) + ss1
+                g3.DrawString("√", fnt, Brushes.Black, xx + i + 3, yy)
+                g3.DrawString(ss, fnt, Brushes.Black, xx + i + 3 + 19, yy)
+                i = i + ss.Length * 16 + 24
+                count = count + ss.Length + 1
+                g3.DrawLine(pen1b, xx + i - ss.Length * 16, yy + 1, xx + i, yy + 1)
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "@" Then
+                st = st.Remove(0, 1) + "   "
+                ppos = st.IndexOf("@")
+                ss = Microsoft.VisualBasic.Left(st, ppos)
+                ss1 = ""
+                For ks As Integer = 1 To ss.Length + 2
+                    ss1 = ss1 + " "
+                Next
+                st = st.Remove(0, ppos) + ss1
+                g3.DrawString(ss, fnt, Brushes.Black, xx + i + 3, yy)
+                i = i + ss.Length * 16
+                count = count + ss.Length
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "¢" Then
+                st = st.Remove(0, 1) + "   "
+                ppos = st.IndexOf("¢")
+                ss = Microsoft.VisualBasic.Left(st, ppos)
+                ss1 = ""
+                For ks As Integer = 1 To ss.Length + 2
+                    ss1 = ss1 + " "
+                Next
+                st = st.Remove(0, ppos) + ss1
+                g3.DrawString(ss, fnt, Brushes.Black, xx + i + 3, yy)
+                i = i + ss.Length * 16
+                count = count + ss.Length
+                g3.DrawArc(pen1b, i - ss.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then
+                g3.DrawString("+", fnt, Brushes.Black, xx + i + 3, yy - 2)
+                g3.DrawString("-", fnt, Brushes.Black, xx + i + 3, yy + 8)
+                i = i + 17
+                count = count + 1
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "^" Then
+                g3.DrawString("2", fntt, Brushes.Black, xx + i + 3, yy)
+                i = i + 12
+                count = count + 1
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ò" Then
+                g3.DrawString("2", fntt, Brushes.Black, xx + i + 3, yy - 12)
+                i = i + 12
+                count = count + 1
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ó" Then
+                g3.DrawString("3", fntt, Brushes.Black, xx + i + 3, yy - 12)
+                i = i + 12
+                count = count + 1
+            ElseIf Microsoft.VisualBasic.Left(st, 1) = "#" Then
+                st = st.Remove(0, 1) + "  "
+                pos = st.IndexOf("/")
+                ss1 = Microsoft.VisualBasic.Left(st, pos)
+                st = st.Remove(0, pos + 1) + "                                       　  "
+                pos = st.IndexOf("#")
+                ss2 = Microsoft.VisualBasic.Left(st, pos)
+                st = st.Remove(0, pos) + "                                    　 "
+
+                i = i + 2
+                If ss1 = "0" Then
+                    g3.DrawString("0", fnt, Brushes.Black, xx + i, yy)
+                    i = i + 15
+                    count = count + 1
+                Else
+                    If ss2 = "1" Then
+                        g3.DrawString(ss1, fnt, Brushes.Black, xx + i, yy)
+                        i = i + ss1.Length * 15
+                        count = count + ss1.ToString.Length
+                    Else
+                        If ss1.ToString.Length < ss2.ToString.Length Then
+                            xhihuku = (ss2.ToString.Length - ss1.ToString.Length) * 7
+                            x = xx + i + 5
+                            lastx = 0
+                            frs = 0
+                            k = 0
+                            overh = 0
+                            imax = 0
+                            For j As Integer = 0 To ss1.Length - 1
+                                If ss1.Substring(j, 1) = "√" Then
+                                    g3.DrawString("√", fnt, Brushes.Black, x, yy - 12)
+                                    frs = x + 15 + 5
+                                    x = x + 15 + 2
+                                    lastx = 6
+                                    overh = 2
+                                Else
+                                    If ss1.Substring(j, 1) = "Æ" Then
+                                        g3.DrawString("+", fnt, Brushes.Black, x + xhihuku, yy - 14)
+                                        g3.DrawString("-", fnt, Brushes.Black, x + xhihuku, yy - 4)
+                                        x = x + 14
+                                    Else
+                                        If ss1.Substring(j, 1) = "^" Then
+                                            g3.DrawString("2", fntt, Brushes.Black, x + xhihuku + 4, yy - 12 + 2)
+                                            x = x + 10
+                                        Else
+                                            If ss1.Substring(j, 1) >= "a" And ss1.Substring(j, 1) <= "z" Then
+                                                g3.DrawString(ss1.Substring(j, 1), fntcc, Brushes.Black, x + xhihuku, yy - 12 - 5 + 2)
+                                            Else
+                                                g3.DrawString(ss1.Substring(j, 1), fnt, Brushes.Black, x + xhihuku, yy - 12)
+                                            End If
+                                            x = x + 14
+                                        End If
+                                    End If
+                                End If
+                                If lastx = 6 Then
+                                    If ss1.Substring(j, 1) = "+" Or ss1.Substring(j, 1) = "-" Then
+                                        imax = x + 5 - 14
+                                    End If
+                                End If
+                            Next
+                            shita = 23
+                            For ck As Integer = 0 To ss2.Length - 1
+                                If ss2.Substring(ck, 1) >= "a" And ss2.Substring(ck, 1) <= "z" Then
+                                    g3.DrawString(ss2.Substring(ck, 1), fntcc, Brushes.Black, xx + i + 5 + 15 * ck, shita + yy - 12 - 5 + 2)
+                                Else
+                                    If ss2.Substring(ck, 1) = "^" Then
+                                        g3.DrawString("2", fntt, Brushes.Black, xx + i + 5 + 15 * ck, shita + yy - 12 + 2)
+                                    Else
+                                        g3.DrawString(ss2.Substring(ck, 1), fnt, Brushes.Black, xx + i + 5 + 15 * ck, shita + yy - 12)
+                                    End If
+                                End If
+                            Next
+                            max = ss2.ToString.Length * 13 + 5
+                            g3.DrawLine(pen1b, xx + i + 5, shita + 2 + yy - 12, xx + i + max + 13, shita + 2 + yy - 12)
+                            i = i + max + 7 + 5
+                            count = count + ss2.ToString.Length + 1
+                        Else
+                            xhihuku = (ss1.ToString.Length - ss2.ToString.Length) * 7
+                            x = xx + i + 5
+                            lastx = 0
+                            frs = 0
+                            k = 0
+                            overh = 0
+                            imax = 0
+                            For j As Integer = 0 To ss1.Length - 1
+                                If ss1.Substring(j, 1) = "√" Then
+                                    g3.DrawString("√", fnt, Brushes.Black, x, yy - 12)
+                                    frs = x + 15 + 5
+                                    x = x + 15 + 2
+                                    lastx = 6
+                                    overh = 2
+                                Else
+                                    If ss1.Substring(j, 1) = "Æ" Then
+                                        g3.DrawString("+", fnt, Brushes.Black, x, yy - 14)
+                                        g3.DrawString("-", fnt, Brushes.Black, x, yy - 4)
+                                        x = x + 14
+                                    Else
+                                        If ss1.Substring(j, 1) = "^" Then
+                                            g3.DrawString("2", fntt, Brushes.Black, x + 4, yy - 12)
+                                            x = x + 10
+                                        Else
+                                            If ss1.Substring(j, 1) >= "a" And ss1.Substring(j, 1) <= "z" Then
+                                                g3.DrawString(ss1.Substring(j, 1), fntcc, Brushes.Black, x, yy - 12 - 5 + 2)
+                                            Else
+                                                g3.DrawString(ss1.Substring(j, 1), fnt, Brushes.Black, x, yy - 12)
+                                            End If
+                                            x = x + 14
+                                        End If
+                                    End If
+                                End If
+                                If lastx = 6 Then
+                                    If ss1.Substring(j, 1) = "+" Or ss1.Substring(j, 1) = "-" Then
+                                        imax = x + 5 - 14
+                                    End If
+                                End If
+                            Next
+                            If lastx = 6 Then
+                                overh = x + 5
+                                If overh > imax And imax > 0 Then
+                                    g3.DrawLine(pen1b, frs, yy - 11, imax, yy - 11)
+                                Else
+                                    g3.DrawLine(pen1b, frs, yy - 11, overh, yy - 11)
+                                End If
+                            End If
+                            shita = 23
+                            For ck As Integer = 0 To ss2.Length - 1
+                                If ss2.Substring(ck, 1) >= "a" And ss2.Substring(ck, 1) <= "z" Then
+                                    g3.DrawString(ss2.Substring(ck, 1), fntcc, Brushes.Black, xx + i + 5 + xhihuku + overh + 15 * ck, shita + yy - 12 - 5 + 2)
+                                Else
+                                    If ss2.Substring(ck, 1) = "^" Then
+                                        g3.DrawString("2", fntt, Brushes.Black, xx + i + 5 + xhihuku + overh + 15 * ck, shita + yy - 12 + 2)
+                                    Else
+                                        g3.DrawString(ss2.Substring(ck, 1), fnt, Brushes.Black, xx + i + 5 + xhihuku + overh + 15 * ck, shita + yy - 12)
+                                    End If
+                                End If
+                            Next
+                            max = ss1.ToString.Length * 14 + 5
+                            g3.DrawLine(pen1b, xx + i + 5, shita + 2 + yy - 12, xx + i + max + 7 + lastx, shita + 2 + yy - 12)
+                            i = i + max + 7 + 5 + lastx - 5
+                            count = count + ss1.ToString.Length + 1
+                        End If
+                    End If
+                End If
+            Else
+                g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fnt, Brushes.Black, xx + i, yy)
+                If Microsoft.VisualBasic.Left(st, 1).Length = LenB(Microsoft.VisualBasic.Left(st, 1)) Then
+                    i = i + 14
+                    count = count + 1
+                Else
+                    If Microsoft.VisualBasic.Left(st, 1) = "°" Then
+                        i = i + 12
+                    Else
+                        i = i + 28
+                    End If
+                    count = count + 2
+                End If
+            End If
+            If count >= (su * 2) Or i > (27 * su) Then
+                If Mid(st, 2, 1) = "。" Or Mid(st, 2, 1) = "，" Or Mid(st, 2, 1) = "," Or Mid(st, 2, 1) = "｡" Then
+                    g3.DrawString(Mid(st, 2, 1), fnt, Brushes.Black, xx + i, yy)
+                    st = st + " "
+                    st = st.Remove(0, 1)
+                End If
+                count = 0
+                yy = yy + y
+                i = 0
+            End If
+            st = st.Remove(0, 1)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Resets the value list before each new problem: the window shrinks to 655 so the RichTextBox
+    ''' is out of view, and Button10 is hidden until a problem that lists its cases shows it.
+    ''' </summary>
+    Sub syoki()
+        RichTextBox1.Text = ""
+        RichTextBox1.Hide()
+        Me.Height = 655
+        Button10.Hide()
+        Button10.Text = "値表示"
+        b10 = False
+    End Sub
+
+    ''' <summary>
+    ''' Staircase of x1 steps into pic, each 40 px wide and 20 px high, from the top at right down
+    ''' to the floor (床) at left, as Form62 draws it.
+    ''' </summary>
+    Public Sub Zukei2(x1 As Integer)
+        pg.FillRectangle(Brushes.White, 0, 0, 600, 600)
+        pg.DrawLine(pen2b, 500, 200, 540, 200)
+        For i = 0 To x1 - 1
+            pg.DrawLine(pen2b, 500 - 40 * i, 200 + i * 20, 500 - 40 * i, 220 + i * 20)
+            pg.DrawLine(pen2b, 500 - 40 * i, 220 + i * 20, 500 - 40 * (i + 1), 220 + i * 20)
+        Next
+        pg.DrawLine(pen2b, 500 - 40 * (x1 - 1) - 50, 220 + (x1 - 1) * 20, 500 - 40 * x1, 220 + (x1 - 1) * 20)
+        pg.DrawString("床", fnt, Brushes.Black, 500 - 40 * (x1 - 1) - 50, 220 + (x1 - 1) * 20)
+    End Sub
+
+    ''' <summary>
+    ''' k/n reduced, in the #numerator/denominator# markup that gyou2 draws as a fraction. For
+    ''' example, bunsu(6, 36) = "#1/6#".
+    ''' </summary>
+    Function bunsu(k As Integer, n As Integer) As String
+        Dim a As Integer = n, b As Integer = k
+        Do While b <> 0
+            Dim r As Integer = a Mod b
+            a = b
+            b = r
+        Loop
+        Return "#" + (k \ a).ToString() + "/" + (n \ a).ToString() + "#"
+    End Function
+
+    ''' <summary>
+    ''' Adds to ways every way up the last n steps with moves of 1 to maxstep steps, each written
+    ''' as its moves joined by "+" after the moves already in mae. For example, n = 3 and maxstep = 2
+    ''' give 1+1+1, 1+2 and 2+1.
+    ''' </summary>
+    Sub noboru(n As Integer, maxstep As Integer, mae As String, ways As List(Of String))
+        If n = 0 Then
+            ways.Add(mae)
+            Exit Sub
+        End If
+        For s As Integer = 1 To Math.Min(maxstep, n)
+            noboru(n - s, maxstep, If(mae = "", "", mae + "+") + s.ToString(), ways)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' n lots, n from 4 to 6, k of them winning (1 or 2); Ａ, Ｂ and Ｃ draw one each in that
+    ''' order without putting it back. Every ordered draw of three lots is counted for Ａ alone
+    ''' winning, Ｃ winning and all three losing.
+    ''' </summary>
+    Sub kakuritu61()
+        syoki()
+        Dim n As Integer = rnd.Next(4, 7)
+        Dim k As Integer = rnd.Next(1, 3)
+        Dim all, adake, c, hazure As Integer
+        For a As Integer = 1 To n
+            For b As Integer = 1 To n
+                For d As Integer = 1 To n
+                    If a <> b And b <> d And a <> d Then
+                        all = all + 1
+                        If a <= k And b > k And d > k Then adake = adake + 1
+                        If d <= k Then c = c + 1
+                        If a > k And b > k And d > k Then hazure = hazure + 1
+                    End If
+                Next
+            Next
+        Next
+        mkota(1) = ""
+        mkota(2) = bunsu(adake, all)
+        mkota(3) = bunsu(c, all)
+        mkota(4) = bunsu(hazure, all)
+        monst(1) = "　" + n.ToString() + "本のくじの中に当たりくじが" + k.ToString() + "本入っている。このくじをＡ，Ｂ，Ｃの3人がこの順に1本ずつ引くとき，次の確率を求めなさい。ただし，引いたくじはもとにもどさない。"
+        monst(2) = "　Ａだけが当たる確率"
+        monst(3) = "　Ｃが当たる確率"
+        monst(4) = "　3人ともはずれる確率"
+        itist(1) = 0
+        itist(2) = 160
+        itist(3) = 280
+        itist(4) = 400
+        itist(5) = 210
+        itist(6) = 330
+        itist(7) = 450
+    End Sub
+
+    ''' <summary>
+    ''' Cards 1 to n, n from 4 to 7, two drawn at once: every pair is listed and counted for an even
+    ''' sum, a product that is a multiple of k (3 or 4), and two odd cards.
+    ''' </summary>
+    Sub kakuritu62()
+        syoki()
+        Dim n As Integer = rnd.Next(4, 8)
+        Dim k As Integer = rnd.Next(3, 5)
+        Dim all, gu, bai, kisu As Integer
+        For i As Integer = 1 To n - 1
+            For j As Integer = i + 1 To n
+                all = all + 1
+                If (i + j) Mod 2 = 0 Then gu = gu + 1
+                If (i * j) Mod k = 0 Then bai = bai + 1
+                If i Mod 2 = 1 And j Mod 2 = 1 Then kisu = kisu + 1
+            Next
+        Next
+        mkota(1) = ""
+        mkota(2) = bunsu(gu, all)
+        mkota(3) = bunsu(bai, all)
+        mkota(4) = bunsu(kisu, all)
+        monst(1) = "　1から" + n.ToString() + "までの数字を1つずつ書いた" + n.ToString() + "枚のカードから，同時に2枚を引くとき，次の確率を求めなさい。"
+        monst(2) = "　2枚の数の和が偶数になる確率"
+        monst(3) = "　2枚の数の積が" + k.ToString() + "の倍数になる確率"
+        monst(4) = "　2枚とも奇数である確率"
+        itist(1) = 0
+        itist(2) = 120
+        itist(3) = 240
+        itist(4) = 360
+        itist(5) = 170
+        itist(6) = 290
+        itist(7) = 410
+    End Sub
+
+    ''' <summary>
+    ''' A regular n-gon, n from 4 to 6, with the point Ｐ on vertex Ａ; Ｐ moves counterclockwise as
+    ''' many vertices as the die shows. The throws are listed and counted for Ｐ on Ｂ after one
+    ''' throw, and on Ａ and on Ｃ after two.
+    ''' </summary>
+    Sub kakuritu63()
+        syoki()
+        Dim n As Integer = rnd.Next(4, 7)
+        Dim b, a, c As Integer
+        For d1 As Integer = 1 To 6
+            If d1 Mod n = 1 Then b = b + 1
+            For d2 As Integer = 1 To 6
+                If (d1 + d2) Mod n = 0 Then a = a + 1
+                If (d1 + d2) Mod n = 2 Then c = c + 1
+            Next
+        Next
+        mkota(1) = ""
+        mkota(2) = bunsu(b, 6)
+        mkota(3) = bunsu(a, 36)
+        mkota(4) = bunsu(c, 36)
+        monst(1) = "　" + If(n = 4, "正方形", "正" + n.ToString() + "角形") + "ＡＢＣＤＥＦ".Substring(0, n) + "の頂点Ａに点Ｐがある。さいころを投げ，出た目の数だけＰは頂点を反時計回りに移動する。"
+        monst(2) = "　1回投げて，Ｐが頂点Ｂにある確率"
+        monst(3) = "　2回投げて，Ｐが頂点Ａにある確率"
+        monst(4) = "　2回投げて，Ｐが頂点Ｃにある確率"
+        itist(1) = 0
+        itist(2) = 120
+        itist(3) = 240
+        itist(4) = 360
+        itist(5) = 170
+        itist(6) = 290
+        itist(7) = 410
+    End Sub
+
+    ''' <summary>
+    ''' Two dice, a on the large and b on the small one, give the point (a, b): of the 36 points,
+    ''' those on y = x, those with y &gt; x, and those on x + y = k (3 to 11).
+    ''' </summary>
+    Sub kakuritu64()
+        syoki()
+        Dim k As Integer = rnd.Next(3, 12)
+        Dim ue, ooki, sen As Integer
+        For a As Integer = 1 To 6
+            For b As Integer = 1 To 6
+                If b = a Then ue = ue + 1
+                If b > a Then ooki = ooki + 1
+                If a + b = k Then sen = sen + 1
+            Next
+        Next
+        mkota(1) = ""
+        mkota(2) = bunsu(ue, 36)
+        mkota(3) = bunsu(ooki, 36)
+        mkota(4) = bunsu(sen, 36)
+        monst(1) = "　大小2つのさいころを同時に投げ，大きいさいころの出た目の数をa，小さいさいころの出た目の数をbとして，座標が(a，b)の点をとるとき，次の確率を求めなさい。"
+        monst(2) = "　点が直線y＝x上にある確率"
+        monst(3) = "　点のy座標がx座標より大きい確率"
+        monst(4) = "　点が直線x＋y＝" + k.ToString() + "上にある確率"
+        itist(1) = 0
+        itist(2) = 160
+        itist(3) = 280
+        itist(4) = 400
+        itist(5) = 210
+        itist(6) = 330
+        itist(7) = 450
+    End Sub
+
+    ''' <summary>
+    ''' n people, 3 to 5, each bring a present and draw one: every way the presents can go round is
+    ''' listed (position i holds whose present person i gets) and those where nobody gets their
+    ''' own counted; the 値表示 list shows them. For example, 4 people give 9 of 24.
+    ''' </summary>
+    Sub kakuritu65()
+        syoki()
+        Button10.Show()
+        Dim n As Integer = rnd.Next(3, 6)
+        Dim hito As String = "ＡＢＣＤＥ".Substring(0, n)
+        Dim watasi As New List(Of String)({""})
+        For i As Integer = 1 To n
+            Dim tugi As New List(Of String)
+            For Each r As String In watasi
+                For Each c As Char In hito
+                    If Not r.Contains(c) Then tugi.Add(r + c)
+                Next
+            Next
+            watasi = tugi
+        Next
+        Dim tigau As New List(Of String)
+        For Each r As String In watasi
+            Dim jibun As Boolean = False
+            For i As Integer = 0 To n - 1
+                If r(i) = hito(i) Then jibun = True
+            Next
+            If Not jibun Then tigau.Add(r)
+        Next
+        RichTextBox1.Text = String.Join(" / ", tigau)
+        mkota(1) = bunsu(tigau.Count, watasi.Count)
+        monst(1) = "　" + n.ToString() + "人がプレゼントを1つずつ持ち寄り，くじで1つずつ受け取って交換するとき，全員が自分以外の人のプレゼントを受け取る確率を求めなさい。"
+        itist(1) = 0
+        itist(5) = 190
+    End Sub
+
+    ''' <summary>
+    ''' n steps, n from 4 to 8, climbed 1 or 2 at a time: the ways that use the 2-step exactly k
+    ''' times (1 to n\2) are listed and counted; the 値表示 list shows them. mkota(2) keeps n for
+    ''' Zukei2.
+    ''' </summary>
+    Sub kakuritu66()
+        syoki()
+        Button10.Show()
+        Dim n As Integer = rnd.Next(4, 9)
+        Dim k As Integer = rnd.Next(1, n \ 2 + 1)
+        Dim ways As New List(Of String)
+        noboru(n, 2, "", ways)
+        Dim atta As List(Of String) = ways.Where(Function(w) w.Split("+"c).Count(Function(s) s = "2") = k).ToList()
+        RichTextBox1.Text = String.Join(" / ", atta)
+        mkota(1) = atta.Count.ToString() + "通り"
+        mkota(2) = n.ToString()
+        mkota(3) = ""
+        mkota(4) = ""
+        monst(1) = "　下の図のような" + n.ToString() + "段の階段を，1段または2段ずつ上るとき，2段上りをちょうど" + k.ToString() + "回使う上り方は何通りあるか求めなさい。"
+        itist(1) = 0
+        itist(5) = 420
+    End Sub
+
+    ''' <summary>
+    ''' The layout of each problem type, as the selection sheets read za: "1" heading and parts
+    ''' (1)-(3), "3" heading and one answer, "4" street grid, "5" stairs, "6" grid with Ａ, each of
+    ''' the figures with one answer. Form64 and Form65 read it too.
+    ''' </summary>
+    Public Const zakei As String = "111135"
+
+    ''' <summary>
+    ''' Makes one variant of problem type t into monst, mkota and itist.
+    ''' </summary>
+    Sub kakuritu(t As Integer)
+        Select Case t
+            Case 1
+                kakuritu61()
+            Case 2
+                kakuritu62()
+            Case 3
+                kakuritu63()
+            Case 4
+                kakuritu64()
+            Case 5
+                kakuritu65()
+            Case 6
+                kakuritu66()
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' Builds a six-variant set of problem type t and previews the last variant. A variant whose
+    ''' texts repeat an earlier one of the set is drawn again, up to 50 times, since some types have
+    ''' only a few different texts.
+    ''' </summary>
+    Sub mon(t As Integer)
+        monnum = t
+        g3.FillRectangle(Brushes.White, 0, 0, 300, 600)
+        PictureBox3.Image = img3
+        Dim seen As New List(Of String)
+        For v As Integer = 1 To 6
+            Dim dd As String = ""
+            For k As Integer = 1 To 50
+                kakuritu(t)
+                dd = monst(1) + "/" + monst(2) + "/" + monst(3) + "/" + monst(4)
+                If Not seen.Contains(dd) Then Exit For
+            Next
+            seen.Add(dd)
+            mondai(v) = monst(1)
+            monkotas(v) = mkota(1)
+            For j As Integer = 1 To 3
+                mondai(10 * j + v) = monst(j + 1)
+                monkotas(10 * j + v) = mkota(j + 1)
+            Next
+        Next
+        For i As Integer = 1 To 7
+            moniti(i) = itist(i)
+        Next
+        g.FillRectangle(Brushes.White, 0, 0, 600, 600)
+        If zakei(t - 1) = "5" Then
+            Zukei2(Integer.Parse(mkota(2)))
+            g.DrawImage(pic, 0, 0)
+        End If
+        g.DrawString(StrConv(t.ToString(), VbStrConv.Wide) + ".", fnt, Brushes.Black, 0, itist(1) + 13)
+        gyou2(20, itist(1), monst(1), 20)
+        If zakei(t - 1) = "1" Then
+            For j As Integer = 1 To 3
+                g.DrawString("(" + j.ToString() + ")", fnt, Brushes.Black, 20, itist(j + 1) + 13)
+                gyou2(50, itist(j + 1), monst(j + 1), 18)
+            Next
+        End If
+        PictureBox1.Image = img
+    End Sub
+
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+        mon(1)
+    End Sub
+
+    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
+        mon(2)
+    End Sub
+
+    Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
+        mon(3)
+    End Sub
+
+    Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
+        mon(4)
+    End Sub
+
+    Private Sub Button5_Click(sender As Object, e As EventArgs) Handles Button5.Click
+        mon(5)
+    End Sub
+
+    Private Sub Button6_Click(sender As Object, e As EventArgs) Handles Button6.Click
+        mon(6)
+    End Sub
+
+    ''' <summary>
+    ''' Regenerates the current problem's set, then reopens Form62 and Form63.
+    ''' </summary>
+    Private Sub Button8_Click(sender As Object, e As EventArgs) Handles Button8.Click
+        If monnum = 0 Then
+            MessageBox.Show("問題が選ばれていません。", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
+        End If
+        mon(monnum)
+        Form62.Close()
+        Form62.Show()
+        Form63.Close()
+        Form63.Show()
+    End Sub
+
+    ''' <summary>
+    ''' Writes the answers of the previewed variant: (1)-(3), or the one answer.
+    ''' </summary>
+    Private Sub Button7_Click(sender As Object, e As EventArgs) Handles Button7.Click
+        g3.FillRectangle(Brushes.White, 0, 0, 230, 600)
+        If monnum > 0 AndAlso zakei(monnum - 1) = "1" Then
+            gyou23(0, 20, "(1)" + mkota(2), 18)
+            gyou23(0, 20 + 1 * 60, "(2)" + mkota(3), 18)
+            gyou23(0, 20 + 2 * 60, "(3)" + mkota(4), 18)
+        ElseIf monnum > 0 Then
+            gyou23(0, 20, mkota(1), 18)
+        End If
+        PictureBox3.Image = img3
+    End Sub
+    Private Sub PictureBox1_MouseClick(sender As Object, e As MouseEventArgs) Handles PictureBox1.MouseClick
+        Dim r As DialogResult = MessageBox.Show("クリックボードにコピーしますか？", "", MessageBoxButtons.YesNo, MessageBoxIcon.Information)
+
+        'メッセージボックスを表示する
+        'クリックボードにコピーする
+        If (r = System.Windows.Forms.DialogResult.Yes) Then
+            With PictureBox1
+                If Not (.Image Is Nothing) Then
+                    ' True keeps the image on the clipboard after the program exits.
+                    Clipboard.SetDataObject(.Image, True)
+                End If
+            End With
+            MessageBox.Show("クリックボードにコピーしました。")
+        End If
+    End Sub
+
+    Private Sub PictureBox3_MouseClick(sender As Object, e As MouseEventArgs) Handles PictureBox3.MouseClick
+        Dim r As DialogResult = MessageBox.Show("クリックボードにコピーしますか？", "", MessageBoxButtons.YesNo, MessageBoxIcon.Information)
+
+        'メッセージボックスを表示する
+        'クリックボードにコピーする
+        If (r = System.Windows.Forms.DialogResult.Yes) Then
+            With PictureBox3
+                If Not (.Image Is Nothing) Then
+                    Clipboard.SetDataObject(.Image, True)
+                End If
+            End With
+            MessageBox.Show("クリックボードにコピーしました。")
+        End If
+    End Sub
+
+    Private Sub Form61_Closed(sender As Object, e As EventArgs) Handles MyBase.Closed
+        Form62.Close()
+        Form63.Close()
+    End Sub
+    Dim b10 As Boolean
+    ''' <summary>
+    ''' 998×803 brings the RichTextBox into view, and 655 hides it again; syoki resets this toggle
+    ''' to hidden.
+    ''' </summary>
+    Private Sub Button10_Click(sender As Object, e As EventArgs) Handles Button10.Click
+        If b10 = False Then
+            Me.Width = 998
+            Me.Height = 803
+            RichTextBox1.Show()
+            Button10.Text = "値非表示"
+            b10 = True
+        Else
+            Me.Height = 655
+            RichTextBox1.Hide()
+            Button10.Text = "値表示"
+            b10 = False
+        End If
+    End Sub
+
+    Private Sub Form61_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        syoki()
+    End Sub
+
+    Private Sub Button9_Click(sender As Object, e As EventArgs) Handles Button9.Click
+        Form65.Close()
+        Form65.Show()
+    End Sub
+
+    Private Sub Button11_Click(sender As Object, e As EventArgs) Handles Button11.Click
+        Form64.Close()
+        Form64.Show()
+    End Sub
+End Class
