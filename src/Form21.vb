@@ -1059,6 +1059,7 @@ Public Class Form21
         End If
         PictureBox3.Image = img3
     End Sub
+
     Private Sub PictureBox1_MouseClick(sender As Object, e As MouseEventArgs) Handles PictureBox1.MouseClick
         Dim r As DialogResult = MessageBox.Show("クリックボードにコピーしますか？", "", MessageBoxButtons.YesNo, MessageBoxIcon.Information)
 
@@ -1094,6 +1095,7 @@ Public Class Form21
         Form22.Close()
         Form23.Close()
     End Sub
+
     Dim b10 As Boolean
     ''' <summary>
     ''' 998×803 brings the RichTextBox into view, and 655 hides it again; syoki resets this toggle

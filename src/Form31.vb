@@ -1078,6 +1078,7 @@ Public Class Form31
         End If
         PictureBox3.Image = img3
     End Sub
+
     Private Sub PictureBox1_MouseClick(sender As Object, e As MouseEventArgs) Handles PictureBox1.MouseClick
         Dim r As DialogResult = MessageBox.Show("クリックボードにコピーしますか？", "", MessageBoxButtons.YesNo, MessageBoxIcon.Information)
 
@@ -1113,6 +1114,7 @@ Public Class Form31
         Form32.Close()
         Form33.Close()
     End Sub
+
     Dim b10 As Boolean
     ''' <summary>
     ''' 998×803 brings the RichTextBox into view, and 655 hides it again; syoki resets this toggle

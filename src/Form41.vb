@@ -1169,6 +1169,7 @@ Public Class Form41
         End If
         PictureBox3.Image = img3
     End Sub
+
     Private Sub PictureBox1_MouseClick(sender As Object, e As MouseEventArgs) Handles PictureBox1.MouseClick
         Dim r As DialogResult = MessageBox.Show("クリックボードにコピーしますか？", "", MessageBoxButtons.YesNo, MessageBoxIcon.Information)
 
@@ -1204,6 +1205,7 @@ Public Class Form41
         Form42.Close()
         Form43.Close()
     End Sub
+
     Dim b10 As Boolean
     ''' <summary>
     ''' 998×803 brings the RichTextBox into view, and 655 hides it again; syoki resets this toggle

@@ -174,8 +174,8 @@ Friend Module Generator
     End Sub
 
     ''' <summary>
-    ''' 選択印刷 with the given types: each slot agrees, takes its type's layout, and the sheets
-    ''' (answers: Nothing where the group has none) read the slots.
+    ''' 選択印刷 with the given types: each slot agrees and takes its type's layout, and the sheets
+    ''' read the slots. sheets names the selection form, its question sheet and any answer sheet.
     ''' </summary>
     Public Sub SelectionFeedsSheets(f As Object, types() As Integer, layouts As String, sheets As String, agrees As Action(Of Integer, Item))
         f.Show()
@@ -188,9 +188,9 @@ Friend Module Generator
         For k As Integer = 1 To 6
             agrees(types(k - 1), New Item(s.mondai, s.monkotas, k))
             Equal(layouts(types(k - 1) - 1).ToString(), s.za(k), "layout of slot " + k.ToString())
+            Equal(s.za(k), q.za(k), "question sheet layout")
             For j As Integer = 0 To 3
                 Equal(s.mondai(10 * j + k), q.mondai(10 * j + k), "question sheet")
-                Equal(s.za(k), q.za(k), "question sheet layout")
                 If a IsNot Nothing Then Equal(s.monkotas(10 * j + k), a.monkotas(10 * j + k), "answer sheet")
             Next
         Next
