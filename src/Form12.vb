@@ -1,34 +1,15 @@
 Imports System.Drawing.Drawing2D
 Public Class Form12
-    Dim memoryImage As Bitmap
-    Public canvas As Bitmap = New Bitmap(1300, 1935)
-    Public gc As Graphics = Graphics.FromImage(canvas)
     Dim img As New Bitmap(1300, 1935), g As Graphics = Graphics.FromImage(img)
-    Dim img2 As New Bitmap(600, 600), g2 As Graphics = Graphics.FromImage(img2)
-    Dim img3 As New Bitmap(300, 600), g3 As Graphics = Graphics.FromImage(img3)
-    Dim img4 As New Bitmap(600, 600), g4 As Graphics = Graphics.FromImage(img4)
-    Dim pic As New Bitmap(600, 600), pg As Graphics = Graphics.FromImage(pic)
 
-    Dim fntcm As New Font("Times New Roman", 23), fnts As New Font("ＭＳ Ｐ明朝", 16)
     Dim fnt As New Font("ＭＳ 明朝", 20)
     Dim fntb As New Font("ＭＳ 明朝", 20, FontStyle.Bold)
-    Dim fntn As New Font("ＭＳ 明朝", 20, FontStyle.Italic)
-
-    Dim fnti As New Font("ＭＳ 明朝", 20, FontStyle.Italic)
-    Dim fntc As New Font("Times New Roman", 26)
     Dim fntcc As New Font("Times New Roman", 22, FontStyle.Italic)
     Dim fntccb As New Font("Times New Roman", 22, FontStyle.Bold Or FontStyle.Italic)
-
-    Dim fntg As New Font("ＭＳ 明朝", 16)
-    Dim fntgi As New Font("ＭＳ 明朝", 16, FontStyle.Italic)
-    Dim fntge As New Font("Times New Roman", 16, FontStyle.Italic)
-    Dim fnt1 As New Font("ＭＳ Ｐゴシック", 20)
     Dim fntt As New Font("ＭＳ Ｐゴシック", 12)
     Dim fnttb As New Font("ＭＳ Ｐゴシック", 12, FontStyle.Bold)
-    Dim fnte As New Font("Times New Roman", 32, FontStyle.Italic)
 
-    Dim pen1b As New Pen(Color.Black, 1), pen2b As New Pen(Color.Black, 2), pen3b As New Pen(Color.Black, 3), pen4b As New Pen(Color.Black, 4), hpen As New Pen(Color.Black, 1), npen As New Pen(Color.Black, 1), pen1r As New Pen(Color.Red, 1)
-    Dim rnd As New Random()
+    Dim pen1b As New Pen(Color.Black, 1)
 
     Public moniti(100) As Integer
     Public monkotas(100) As String
@@ -44,16 +25,6 @@ Public Class Form12
     ''' </summary>
     Public Shared Function LenB(ByVal stTarget As String) As Integer
         Return System.Text.Encoding.GetEncoding("Shift_JIS").GetByteCount(stTarget)
-    End Function
-    ''' <summary>
-    ''' Returns the whole string instead of throwing when it is shorter than iLength; sLeft does the
-    ''' same.
-    ''' </summary>
-    Public Shared Function sRight(stTarget As String, iLength As Integer) As String
-        If stTarget.Length() >= iLength Then Return stTarget.Substring(stTarget.Length() - iLength) Else Return stTarget
-    End Function
-    Public Shared Function sLeft(stTarget As String, iLength As Integer) As String
-        If stTarget.Length() >= iLength Then Return stTarget.Substring(0, iLength) Else Return stTarget
     End Function
 
     Private Sub Button1_Click(sender As System.Object, e As System.EventArgs) Handles Button1.Click

@@ -1,44 +1,18 @@
 Public Class Form41
-    Public canvas As New Bitmap(1300, 1935)
-    Public gc As Graphics = Graphics.FromImage(canvas)
-    Public kotacan1 As Bitmap = New Bitmap(600, 600)
-    Dim gc1 As Graphics = Graphics.FromImage(kotacan1)
-    Public g4can1 As Bitmap = New Bitmap(600, 50)
-    Dim g4c1 As Graphics = Graphics.FromImage(g4can1)
-
     Dim img As New Bitmap(1300, 600)
     Dim g As Graphics = Graphics.FromImage(img)
-    Dim img2 As New Bitmap(600, 600)
-    Dim g2 As Graphics = Graphics.FromImage(img2)
     Dim img3 As New Bitmap(300, 600)
     Dim g3 As Graphics = Graphics.FromImage(img3)
-    Dim img4 As New Bitmap(600, 600)
-    Dim g4 As Graphics = Graphics.FromImage(img4)
 
     Dim pic As New Bitmap(600, 600)
     Dim pg As Graphics = Graphics.FromImage(pic)
 
-    Dim fntcm As New Font("Times New Roman", 23)
-    Dim fnts As New Font("ＭＳ Ｐ明朝", 16)
     Dim fnt As New Font("ＭＳ 明朝", 20)
-    Dim fntn As New Font("ＭＳ 明朝", 20, FontStyle.Bold)
-    Dim fnti As New Font("ＭＳ 明朝", 20, FontStyle.Italic)
-    Dim fntc As New Font("Times New Roman", 26)
     Dim fntcc As New Font("Times New Roman", 22, FontStyle.Italic)
-    Dim fntg As New Font("ＭＳ 明朝", 16)
-    Dim fntgi As New Font("ＭＳ 明朝", 16, FontStyle.Italic)
-    Dim fntge As New Font("Times New Roman", 16, FontStyle.Italic)
-    Dim fnt1 As New Font("ＭＳ Ｐゴシック", 20)
     Dim fntt As New Font("ＭＳ Ｐゴシック", 12)
-    Dim fnte As New Font("Times New Roman", 32, FontStyle.Italic)
 
     Dim pen1b As New Pen(Color.Black, 1)
     Dim pen2b As New Pen(Color.Black, 2)
-    Dim pen3b As New Pen(Color.Black, 3)
-    Dim pen4b As New Pen(Color.Black, 4)
-    Dim hpen As New Pen(Color.Black, 1)
-    Dim npen As New Pen(Color.Black, 1)
-    Dim pen1r As New Pen(Color.Red, 1)
 
     Dim rnd As New Random
 
@@ -51,12 +25,6 @@ Public Class Form41
     Public monkotas(100) As String
     Public mondai(120) As String
     Public monnum As Integer
-    Public dai As String
-    Public kota As String
-    Public dai1 As String
-    Public dai2 As String
-    Public zan1 As String
-    Public zan2 As String
     Public za(100) As String
     Public mkota(4) As String
     Public monst(4) As String
