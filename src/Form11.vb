@@ -100,6 +100,8 @@ Public Class Form11
         g.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img, xx - 10, yy - 13, 30, bai)
+        g.Dispose()
+        img.Dispose()
     End Sub
 
     Sub gkakko(xx As Integer, yy As Integer, bai As Integer)
@@ -109,6 +111,8 @@ Public Class Form11
         g.DrawString("{", fntc, Brushes.Black, 0, 0)
         ' The local g shadows the form's field, so Me.g is needed to reach the question canvas.
         Me.g.DrawImage(img, xx - 10, yy - 13, 30, bai)
+        g.Dispose()
+        img.Dispose()
     End Sub
 
     ''' <summary>
@@ -233,7 +237,7 @@ Public Class Form11
                 g.DrawString(ss, fnt, Brushes.Black, xx + i + 3, yy)
                 i = i + ss.Length * 16
                 count = count + ss.Length
-                g.DrawArc(pen1b, i - ss.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                g.DrawArc(pen1b, xx + i - ss.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then
                 g.DrawString("+", fnt, Brushes.Black, xx + i + 3, yy - 2)
                 g.DrawString("-", fnt, Brushes.Black, xx + i + 3, yy + 8)
@@ -318,7 +322,7 @@ Public Class Form11
                                     End If
                                 End If
                             Next
-                            If ss1.IndexOf("√") > 0 Then
+                            If ss1.IndexOf("√") >= 0 Then
                                 g.DrawLine(pen1b, xr + xhihuku, yy - 11, xr + xhihuku + 15 * len1 - 7, yy - 11)
                             End If
                             shita = 23
@@ -395,11 +399,11 @@ Public Class Form11
                             ' end of the numerator. If a + or - followed the root, it stops at
                             ' imax instead. For example, √5+1 puts the bar over 5 alone.
                             If lastx = 6 Then
-                                overh = x + 5
-                                If overh > imax And imax > 0 Then
+                                xr = x + 5
+                                If xr > imax And imax > 0 Then
                                     g.DrawLine(pen1b, frs, yy - 11, imax, yy - 11)
                                 Else
-                                    g.DrawLine(pen1b, frs, yy - 11, overh, yy - 11)
+                                    g.DrawLine(pen1b, frs, yy - 11, xr, yy - 11)
                                 End If
                             End If
                             shita = 23
@@ -470,6 +474,8 @@ Public Class Form11
             End If
             st = st.Remove(0, 1)
         Next
+        ig.Dispose()
+        img.Dispose()
     End Sub
 
     ''' <summary>
@@ -758,6 +764,8 @@ Public Class Form11
             End If
             st = st.Remove(0, 1)
         Next
+        ig.Dispose()
+        img.Dispose()
     End Sub
 
     ''' <summary>
@@ -1529,7 +1537,7 @@ Public Class Form11
                 dd = monst(2)
                 hh = mkota(2)
                 '同じ問題がでたか？
-                For l As Integer = 11 To q - 1
+                For l As Integer = 11 To x - 1
                     If dd = mondai(l) Then
                         f = True  '同じ問題だった=true
                     End If
@@ -1552,7 +1560,7 @@ Public Class Form11
                 dd = monst(3)
                 hh = mkota(3)
                 '同じ問題がでたか？
-                For l As Integer = 21 To q - 1
+                For l As Integer = 21 To x - 1
                     If dd = mondai(l) Then
                         f = True  '同じ問題だった=true
                     End If
@@ -1575,7 +1583,7 @@ Public Class Form11
                 dd = monst(4)
                 hh = mkota(4)
                 '同じ問題がでたか？
-                For l As Integer = 31 To q - 1
+                For l As Integer = 31 To x - 1
                     If dd = mondai(l) Then
                         f = True  '同じ問題だった=true
                     End If
