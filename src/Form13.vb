@@ -144,6 +144,8 @@ Public Class Form13
         ' 10 px left and 13 px up from (xx, yy). The image is opaque white, so it covers what lies
         ' beneath.
         g3.DrawImage(img, xx - 10, yy - 13, 30, bai)
+        g.Dispose()
+        img.Dispose()
 
     End Sub
     Public Sub gkakko(ByVal xx As Integer, ByVal yy As Integer, ByVal bai As Integer)
@@ -154,6 +156,8 @@ Public Class Form13
         g.DrawString("{", fntc, Brushes.Black, 0, 0)
         ' The local g hides the field, so Me.g is needed to draw on the page image.
         Me.g.DrawImage(img, xx - 10, yy - 13, 30, bai)
+        g.Dispose()
+        img.Dispose()
 
     End Sub
     ''' <summary>
@@ -406,11 +410,11 @@ Public Class Form13
                                                                                             End If
                                                                                         Next
 
-                                                                                        ' This overline is drawn only when the root sign is
-                                                                                        ' not the first numerator character. It starts just
+                                                                                        ' This overline is drawn whenever the numerator holds
+                                                                                        ' a root sign. It starts just
                                                                                         ' right of the sign and spans 15 px per character
                                                                                         ' from the sign to the end, minus 7.
-                                                                                        If stk.IndexOf("√") > 0 Then
+                                                                                        If stk.IndexOf("√") >= 0 Then
                                                                                             g.DrawLine(pen1b, w + m, yy - 11, w + m + 15 * x - 7, yy - 11)
                                                                                         End If
 
@@ -618,6 +622,8 @@ Public Class Form13
 
         Next
 
+        g5.Dispose()
+        img5.Dispose()
     End Sub
     ''' <summary>
     ''' This uses the same markup and layout as gyou2 but draws onto img3 through g3. "Þ", "Ý", "ß"
@@ -777,11 +783,13 @@ Public Class Form13
                                                                                 d = 0
                                                                                 For j = 0 To stk.Length - 1
                                                                                     If stk.Substring(j, 1) = "√" Then
-                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, px, yy - 12)
+                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, px + m, yy - 12)
                                                                                         b = px + 15 + 5
                                                                                         px = px + 15 + 2
                                                                                         v = 6
                                                                                         fugo = 2
+                                                                                        w = px
+                                                                                        x = stk.Length - stk.IndexOf("√")
                                                                                     Else
                                                                                         If stk.Substring(j, 1) = "Æ" Then
                                                                                             g3.DrawString("+", fonttype1, Brushes.Black, px + m, yy - 14)
@@ -805,6 +813,9 @@ Public Class Form13
                                                                                         End If
                                                                                     End If
                                                                                 Next
+                                                                                If stk.IndexOf("√") >= 0 Then
+                                                                                    g3.DrawLine(pen1b, w + m, yy - 11, w + m + 15 * x - 7, yy - 11)
+                                                                                End If
                                                                                 For j = 0 To sts.Length - 1
                                                                                     If sts.Substring(j, 1) >= "a" And sts.Substring(j, 1) <= "z" Then
                                                                                         g3.DrawString(sts.Substring(j, 1), fonttype3, Brushes.Black, xx + sa + 5 + 15 * j, 23 + yy - 12 - 5 + 2)
