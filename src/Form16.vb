@@ -326,7 +326,7 @@ Public Class Form16
                             If pc.Substring(k1, 1) = "+" Or pc.Substring(k1, 1) = "-" Then go = hi2 + 5 - 14
                         End If
                     Next
-                    If pc.IndexOf("√") > 0 Then
+                    If pc.IndexOf("√") >= 0 Then
                         g.DrawLine(pen1b, KE1 + hiss, yy - 11, KE1 + hiss + 15 * KE2 - 7, yy - 11)
                     End If
                     Dim i1 As Integer
@@ -474,6 +474,8 @@ Public Class Form16
             End If
             st = st.Remove(0, 1)
         Next
+        g5.Dispose()
+        img5.Dispose()
 
     End Sub
 
@@ -494,7 +496,7 @@ Public Class Form16
         su1 = 0
         Dim i As Integer
         For i = 1 To st.Length
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, i) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + s, yy - 6 + 2)
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     s = s + 22
@@ -619,7 +621,7 @@ Public Class Form16
                     Dim k1 As Integer
                     For k1 = 0 To pc.Length - 1
                         If pc.Substring(k1, 1) = "√" Then
-                            g3.DrawString("√", fonttype1, Brushes.Black, hi2, yy - 12)
+                            g3.DrawString("√", fonttype1, Brushes.Black, hi2 + hiss, yy - 12)
                             kanmas = hi2 + 15 + 5
                             hi2 = hi2 + 15 + 2
                             pkanma = 6
@@ -643,6 +645,14 @@ Public Class Form16
                             If pc.Substring(k1, 1) = "+" Or pc.Substring(k1, 1) = "-" Then go = hi2 + 5 - 14
                         End If
                     Next
+                    If pkanma = 6 Then
+                        kanma = hi2 + 5
+                        If kanma > go And go > 0 Then
+                            g3.DrawLine(pen1b, kanmas + hiss, yy - 11, go + hiss, yy - 11)
+                        Else
+                            g3.DrawLine(pen1b, kanmas + hiss, yy - 11, kanma + hiss, yy - 11)
+                        End If
+                    End If
                     Dim i1 As Integer
                     For i1 = 0 To pc1.Length - 1
                         If pc1.Substring(i1, 1) >= "a" And pc1.Substring(i1, 1) <= "z" Then
@@ -813,7 +823,7 @@ Public Class Form16
             g.DrawString("(2)", fnt, Brushes.Black, 20 + hankaku, moniti(23 + birei) + 13 + tatetokei)
             g.DrawString("(3)", fnt, Brushes.Black, 20 + hankaku, moniti(33 + birei) + 13 + tatetokei)
 
-            gyou2(20 + hankaku, moniti(birei) + tatetokei, mondai(3 + birei), 20)
+            gyou2(20 + hankaku, moniti(3 + birei) + tatetokei, mondai(3 + birei), 20)
             gyou2(50 + hankaku, moniti(13 + birei) + tatetokei, mondai(13 + birei), 18)
             gyou2(50 + hankaku, moniti(23 + birei) + tatetokei, mondai(23 + birei), 18)
             gyou2(50 + hankaku, moniti(33 + birei) + tatetokei, mondai(33 + birei), 18)
