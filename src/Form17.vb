@@ -263,7 +263,7 @@ Public Class Form17
                 g.DrawString(moji1, fonttype1, Brushes.Black, xx + min1 + 3, yy)
                 min1 = min1 + moji1.Length * 16
                 min2 = min2 + moji1.Length
-                g.DrawArc(pen1b, min1 - moji1.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                g.DrawArc(pen1b, xx + min1 - moji1.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
             ElseIf Strings.Left(st, 1) = "Æ" Then
                 g.DrawString("+", fonttype1, Brushes.Black, xx + min1 + 3, yy - 2)
                 g.DrawString("-", fonttype1, Brushes.Black, xx + min1 + 3, yy + 8)
@@ -348,7 +348,7 @@ Public Class Form17
                             End If
                         End If
                     Next
-                    If moji1.IndexOf("√") > 0 Then
+                    If moji1.IndexOf("√") >= 0 Then
                         g.DrawLine(pen1b, min5 + msum1, yy - 11, min5 + msum1 + 15 * min6 - 7, yy - 11)
                     End If
                     '
@@ -504,6 +504,8 @@ Public Class Form17
             End If
             st = st.Remove(0, 1)
         Next
+        gg.Dispose()
+        img.Dispose()
     End Sub
     ''' <summary>
     ''' Lays out text like gyou2 but onto g3, the 300×600 bitmap. It has no "Þ"/"Ý" markers and no
@@ -520,7 +522,7 @@ Public Class Form17
         min2 = 0
 
         For i = 1 To st.Length
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, i) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + min1, yy - 6 + 2)
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     min1 = min1 + 22
@@ -595,7 +597,7 @@ Public Class Form17
                 g3.DrawString(moji1, fonttype1, Brushes.Black, xx + min1 + 3, yy)
                 min1 = min1 + moji1.Length * 16
                 min2 = min2 + moji1.Length
-                g3.DrawArc(pen1b, min1 - moji1.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                g3.DrawArc(pen1b, xx + min1 - moji1.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
             ElseIf Strings.Left(st, 1) = "Æ" Then
                 g3.DrawString("+", fonttype1, Brushes.Black, xx + min1 + 3, yy - 2)
                 g3.DrawString("-", fonttype1, Brushes.Black, xx + min1 + 3, yy + 8)
@@ -644,11 +646,13 @@ Public Class Form17
                     min7 = 0
                     For qi = 0 To moji1.Length - 1
                         If moji1.Substring(qi, 1) = "√" Then
-                            g3.DrawString("√", fonttype1, Brushes.Black, msum3, yy - 12)
+                            g3.DrawString("√", fonttype1, Brushes.Black, msum3 + msum1, yy - 12)
                             msum5 = msum3 + 15 + 5
                             msum3 = msum3 + 15 + 2
                             msum4 = 6
                             msum2 = 2
+                            min5 = msum3
+                            min6 = moji1.Length - moji1.IndexOf("√")
                         ElseIf moji1.Substring(qi, 1) = "Æ" Then
                             g3.DrawString("+", fonttype1, Brushes.Black, msum3 + msum1, yy - 14)
                             g3.DrawString("-", fonttype1, Brushes.Black, msum3 + msum1, yy - 4)
@@ -670,6 +674,9 @@ Public Class Form17
                             End If
                         End If
                     Next
+                    If moji1.IndexOf("√") >= 0 Then
+                        g3.DrawLine(pen1b, min5 + msum1, yy - 11, min5 + msum1 + 15 * min6 - 7, yy - 11)
+                    End If
                     '
                     '下の行が長い場合
                     '
