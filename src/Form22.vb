@@ -101,6 +101,8 @@ Public Class Form22
         gtmp.FillRectangle(Brushes.White, 0, 0, 30, 60)
         gtmp.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img3, xx - 10, yy - 13, 30, bai)
+        gtmp.Dispose()
+        img3.Dispose()
     End Sub
     ''' <summary>
     ''' Same brace as kakko, but here the local g3 draws the scratch glyph and the result goes onto
@@ -111,6 +113,8 @@ Public Class Form22
         g3.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g3.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img3, xx - 10, yy - 13, 30, bai)
+        g3.Dispose()
+        img3.Dispose()
     End Sub
 
     ''' <summary>
@@ -321,7 +325,7 @@ Public Class Form22
                         ' character. x2 counts the characters from the root to the end, at 15 px
                         ' each.
                         If s1.IndexOf("√") > 0 Then
-                            g.DrawLine(pen1b, x1 + ch, yy - 11, x1 + ch + 15 * x2 - 7, yy - 11)
+                            g.DrawLine(pen1b, x1 + ch, yy - 11, If(chcc1 > 0, chcc1 + ch, x1 + ch + 15 * x2 - 7), yy - 11)
                         End If
                         For s = 0 To s2.Length - 1
                             If s2.Substring(s, 1) >= "a" And s2.Substring(s, 1) <= "z" Then
@@ -460,6 +464,8 @@ Public Class Form22
             End If
             st = st.Remove(0, 1)
         Next
+        g3.Dispose()
+        img3.Dispose()
     End Sub
     ''' <summary>
     ''' Same markup renderer as gyou2, but it draws through g3 onto the 300×600 img3 instead of the
@@ -480,7 +486,7 @@ Public Class Form22
         k = 0
         i = 0
         For j = 1 To st.Length
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, j) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + k, yy - 6 + 2)
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     k += 22
@@ -613,7 +619,7 @@ Public Class Form22
                         chcc1 = 0
                         For s = 0 To s1.Length - 1
                             If s1.Substring(s, 1) = "√" Then
-                                g3.DrawString("√", fonttype1, Brushes.Black, ch2, yy - 12)
+                                g3.DrawString("√", fonttype1, Brushes.Black, ch2 + ch, yy - 12)
                                 ch1 = ch2 + 15 + 5
                                 ch2 = ch2 + 15 + 2
                                 buncnt = 6
@@ -730,6 +736,8 @@ Public Class Form22
             End If
             st = st.Remove(0, 1)
         Next
+        gtmp.Dispose()
+        img3.Dispose()
     End Sub
 
     Private Sub PictureBox1_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseClick
