@@ -145,6 +145,8 @@ Public Class Form32
         g.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img, xx - 10, yy - 13, 30, bai)
+        g.Dispose()
+        img.Dispose()
     End Sub
 
     ''' <summary>
@@ -157,6 +159,8 @@ Public Class Form32
         g.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g.DrawString("{", fntc, Brushes.Black, 0, 0)
         Me.g.DrawImage(img, xx - 10, yy - 13, 30, bai)
+        g.Dispose()
+        img.Dispose()
     End Sub
 
     Public Sub gyou2(xx As Integer, yy As Integer, st As String, su As Integer) '0-9までの数字の上下幅は13
@@ -387,7 +391,7 @@ Public Class Form32
                             End If
                         Next
                         '冪でないときはこう表す（－が大きい時は難）
-                        If mm.IndexOf("√") > 0 Then
+                        If mm.IndexOf("√") >= 0 Then
                             ' The overbar starts at ww, just after the root sign. It runs 15 px
                             ' per character from the root to the end of mm, less 7. Example: mm =
                             ' "1√3" gives n4 = 2 and a 23 px bar.
@@ -449,7 +453,7 @@ Public Class Form32
                                 g.DrawString("2", fonttype2, Brushes.Black, ii + 4, yy - 12)
                                 ii = ii + 10
                             ElseIf mm.Substring(i1, 1) >= "a" And mm.Substring(i1, 1) <= "z" Then
-                                g.DrawString(mm.Substring(i1, 1), fonttype3, Brushes.Black, ii, yy - 12 - 5)
+                                g.DrawString(mm.Substring(i1, 1), fonttype3, Brushes.Black, ii, yy - 12 - 5 + 2)
                                 ii = ii + 14
                             Else
                                 g.DrawString(mm.Substring(i1, 1), fonttype1, Brushes.Black, ii, yy - 12)
@@ -546,6 +550,8 @@ Public Class Form32
 
             st = st.Remove(0, 1)
         Next
+        kg.Dispose()
+        kimg.Dispose()
     End Sub
 
     ''' <summary>
