@@ -413,7 +413,7 @@ Public Class Form33
                                                                                                 End If
                                                                                             End If
                                                                                         Next
-                                                                                        If ok1.IndexOf("√") > 0 Then
+                                                                                        If ok1.IndexOf("√") >= 0 Then
                                                                                             g.DrawLine(pen1b, ok13 + del, yy - 11, ok13 + del + 15 * ok15 - 7, yy - 11)
                                                                                         End If
                                                                                         ' Denominator characters advance a fixed 15 px each
@@ -614,6 +614,8 @@ Public Class Form33
             End If
             st = st.Remove(0, 1)
         Next
+        g7.Dispose()
+        img.Dispose()
     End Sub
     ''' <summary>
     ''' Uses the same markup and line-break rules as gyou2, but draws onto img3 through g3. There is
@@ -634,7 +636,7 @@ Public Class Form33
         ' The bound is fixed at the starting length, as in gyou2. Each pass removes one leading
         ' character, and multi-character tokens pad the tail with spaces to keep the count.
         For loop1 = 1 To st.Length
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, loop1) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + yil, yy - 6 + 2)
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     yil = yil + 22
@@ -768,7 +770,7 @@ Public Class Form33
                                                                                 ok13 = 0
                                                                                 For loop2 = 0 To ok1.Length - 1
                                                                                     If ok1.Substring(loop2, 1) = "√" Then
-                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, x, yy - 12)
+                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, x + del, yy - 12)
                                                                                         ok6 = x + 15 + 5
                                                                                         x = x + 15 + 2
                                                                                         ok5 = 6
