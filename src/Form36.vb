@@ -414,7 +414,7 @@ Public Class Form36
                                                                                                 End If
                                                                                             Next
 
-                                                                                            If mozi1.IndexOf("√") > 0 Then
+                                                                                            If mozi1.IndexOf("√") >= 0 Then
                                                                                                 g.DrawLine(pen1b, su1 + DD, yy - 11, su1 + DD + 15 * kakometsuki - 7, yy - 11)
                                                                                             End If
 
@@ -645,7 +645,7 @@ Public Class Form36
         Dim kari As Integer
         Dim len1 As Integer = st.Length
         For j As Integer = 1 To len1
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, j) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + t, (yy - 6) + 2)
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     t += 22
@@ -785,7 +785,7 @@ Public Class Form36
                                                                                     mozi5 = 0
                                                                                     For n = 0 To mozi1.Length - 1
                                                                                         If mozi1.Substring(n, 1) = "√" Then
-                                                                                            g3.DrawString("√", fonttype1, Brushes.Black, mozi3, yy - 12)
+                                                                                            g3.DrawString("√", fonttype1, Brushes.Black, mozi3 + DD, yy - 12)
                                                                                             mozi4kari = mozi3 + 15 + 5 '開始点4（√の終了x座標）
                                                                                             mozi3 = mozi3 + 15 + 2
                                                                                             mozi3kari = 6
