@@ -394,7 +394,7 @@ Public Class Form37
                             End If
                         Next
                         '（分母）前分
-                        If string1.IndexOf("√") > 0 Then
+                        If string1.IndexOf("√") >= 0 Then
                             g.DrawLine(pen1b, xx1 + len4, yy - 11, xx1 + len4 + 15 * len9 - 7, yy - 11)
                         End If
                         For j = 0 To string2.Length - 1
@@ -608,7 +608,7 @@ Public Class Form37
         sai = 0
         For i = 1 To st.Length
 
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, i) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + len1, yy - 6 + 2)
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     len1 = len1 + 22
@@ -746,11 +746,12 @@ Public Class Form37
                         '（分子）前分
                         For j = 0 To string1.Length - 1
                             If string1.Substring(j, 1) = "√" Then
-                                g3.DrawString("√", fonttype1, Brushes.Black, len6, yy - 12)
+                                g3.DrawString("√", fonttype1, Brushes.Black, len6 + len4, yy - 12)
                                 lx1 = len6 + 15 + 5            'ルート基準点を保存
                                 len6 = len6 + 15 + 2            '+2
                                 lx2 = 6                    'ルート横規定値に順序番号代入
                                 syo = 2
+                                len9 = string1.Length - string1.IndexOf("√")
                             ElseIf string1.Substring(j, 1) = "Æ" Then
                                 g3.DrawString("+", fonttype1, Brushes.Black, len6 + len4, yy - 14)
                                 g3.DrawString("-", fonttype1, Brushes.Black, len6 + len4, yy - 4)
@@ -772,6 +773,9 @@ Public Class Form37
                                 End If
                             End If
                         Next
+                        If string1.IndexOf("√") >= 0 Then
+                            g3.DrawLine(pen1b, lx1 - 3 + len4, yy - 11, lx1 - 3 + len4 + 15 * len9 - 7, yy - 11)
+                        End If
                         '（分母）前分
                         For j = 0 To string2.Length - 1
                             If string2.Substring(j, 1) >= "a" And string2.Substring(j, 1) <= "z" Then
