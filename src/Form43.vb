@@ -163,6 +163,8 @@ Public Class Form43
         g5.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g5.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img5, xx - 10, yy - 13, 30, bai)
+        g5.Dispose()
+        img5.Dispose()
 
     End Sub
 
@@ -175,6 +177,8 @@ Public Class Form43
         g5.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g5.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img5, xx - 10, yy - 13, 30, bai)
+        g5.Dispose()
+        img5.Dispose()
 
     End Sub
     ''' <summary>
@@ -437,7 +441,7 @@ Public Class Form43
 
                                                                                             End If
                                                                                         Next
-                                                                                        If jou.IndexOf("√") > 0 Then
+                                                                                        If jou.IndexOf("√") >= 0 Then
                                                                                             g.DrawLine(pen1b, gt762 + sa5a, yy - 11, gt762 + sa5a + 15 * gt763 - 7, yy - 11)
                                                                                         End If
 
@@ -517,7 +521,7 @@ Public Class Form43
                                                                                                         gt10 += 10
                                                                                                     Else
                                                                                                         If jou.Substring(ka, 1) >= "a" And jou.Substring(ka, 1) <= "z" Then
-                                                                                                            g.DrawString(jou.Substring(ka, 1), fonttype3, Brushes.Black, gt10, yy - 12 - 5)
+                                                                                                            g.DrawString(jou.Substring(ka, 1), fonttype3, Brushes.Black, gt10, yy - 12 - 5 + 2)
                                                                                                         Else
                                                                                                             g.DrawString(jou.Substring(ka, 1), fonttype1, Brushes.Black, gt10, yy - 12)
                                                                                                         End If
@@ -642,6 +646,8 @@ Public Class Form43
             End If
             st = st.Remove(0, 1)
         Next
+        g5.Dispose()
+        img5.Dispose()
     End Sub
 
 
