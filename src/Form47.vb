@@ -403,7 +403,7 @@ Public Class Form47
             Next
 
 
-            If gew1.IndexOf("√") > 0 Then
+            If gew1.IndexOf("√") >= 0 Then
               g.DrawLine(pen1b, gewz10 + gewz, yy - 11, gewz10 + gewz + 15 * gai - 7, yy - 11)
             End If
 
@@ -596,6 +596,8 @@ Public Class Form47
 
     Next
 
+    g33.Dispose()
+    img33.Dispose()
 
   End Sub
 
@@ -626,7 +628,7 @@ Public Class Form47
 
     For i = 1 To st.Length
 
-      If Strings.Left(st, 1) >= "a" And Strings.Left(st, i) <= "z" Then
+      If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then
         g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + aa, yy - 6 + 2)
         If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
           aa += 22
@@ -781,7 +783,7 @@ Public Class Form47
             For s1 = 0 To gew1.Length - 1
 
               If gew1.Substring(s1, 1) = "√" Then
-                g3.DrawString("√", fonttype1, Brushes.Black, gewz1, yy - 12)
+                g3.DrawString("√", fonttype1, Brushes.Black, gewz1 + gewz, yy - 12)
                 ue = gewz1 + 15 + 5
                 gewz1 = gewz1 + 15 + 2
 
@@ -955,6 +957,8 @@ Public Class Form47
 
     Next
 
+    g33.Dispose()
+    img33.Dispose()
 
   End Sub
 
