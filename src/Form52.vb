@@ -274,7 +274,7 @@ Public Class Form52
                 g.DrawString(num, fonttype1, Brushes.Black, xx + i + 3, yy)
                 i = i + num.Length * 16
                 j = j + num.Length
-                g.DrawArc(pen1b, i - num.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                g.DrawArc(pen1b, xx + i - num.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
             ElseIf Strings.Left(st, 1) = "Æ" Then
                 ' A "+" over a lowered "-" forms a plus-minus sign 17 px wide.
                 g.DrawString("+", fonttype1, Brushes.Black, xx + i + 3, yy - 2)
@@ -369,7 +369,7 @@ Public Class Form52
                             End If
                         End If
                     Next
-                    If num.IndexOf("√") > 0 Then
+                    If num.IndexOf("√") >= 0 Then
                         g.DrawLine(pen1b, ss2 + tate, yy - 11, ss2 + tate + 15 * n1 - 7, yy - 11)
                     End If
 
@@ -519,6 +519,8 @@ Public Class Form52
             End If
             st = st.Remove(0, 1)
         Next
+        kg.Dispose()
+        kimg.Dispose()
     End Sub
     ''' <summary>
     ''' Same layout as gyou2, but it draws on g3 and has neither the flag markers nor the
@@ -534,7 +536,7 @@ Public Class Form52
         i = 0 'xの位置
         j = 0 '文字数
         For m = 1 To st.Length
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, m) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + i, yy - 6 + 2)
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     i = i + 22
@@ -614,7 +616,7 @@ Public Class Form52
                 g3.DrawString(num, fonttype1, Brushes.Black, xx + i + 3, yy)
                 i = i + num.Length * 16
                 j = j + num.Length
-                g3.DrawArc(pen1b, i - num.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                g3.DrawArc(pen1b, xx + i - num.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
             ElseIf Strings.Left(st, 1) = "Æ" Then
                 g3.DrawString("+", fonttype1, Brushes.Black, xx + i + 3, yy - 2)
                 g3.DrawString("-", fonttype1, Brushes.Black, xx + i + 3, yy + 8)
@@ -665,10 +667,12 @@ Public Class Form52
 
                     For t = 0 To num.Length - 1
                         If num.Substring(t, 1) = "√" Then
-                            g3.DrawString("√", fonttype1, Brushes.Black, title, yy - 12)
+                            g3.DrawString("√", fonttype1, Brushes.Black, title + tate, yy - 12)
 
                             title3 = title + 15 + 5
                             title = title + 15 + 2
+                            ss2 = title
+                            n1 = num.Length - num.IndexOf("√")
                             ruto = 6
                             bunsu = 2
                         ElseIf num.Substring(t, 1) = "Æ" Then
@@ -694,6 +698,9 @@ Public Class Form52
                             End If
                         End If
                     Next
+                    If num.IndexOf("√") >= 0 Then
+                        g3.DrawLine(pen1b, ss2 + tate, yy - 11, ss2 + tate + 15 * n1 - 7, yy - 11)
+                    End If
 
                     For t = 0 To num2.Length - 1
                         If num2.Substring(t, 1) >= "a" And num2.Substring(t, 1) <= "z" Then
