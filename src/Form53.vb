@@ -171,6 +171,8 @@ Public Class Form53
         g5.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g5.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img5, xx - 10, yy - 13, 30, bai)
+        g5.Dispose()
+        img5.Dispose()
     End Sub
     ''' <summary>
     ''' As kakko, but drawn onto the sheet through g.
@@ -182,6 +184,8 @@ Public Class Form53
         g5.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g5.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img5, xx - 10, yy - 13, 30, bai)
+        g5.Dispose()
+        img5.Dispose()
     End Sub
     ''' <summary>
     ''' Lays out st on g from (xx, yy + 12), one character per pass, interpreting the inline markers
@@ -308,7 +312,7 @@ Public Class Form53
                 g.DrawString(stq, fonttype1, Brushes.Black, xx + i + 3, yy)   '漢代の数字
                 i = i + (stq.Length * 16)
                 j = j + stq.Length
-                g.DrawArc(pen1b, i - (stq.Length * 8) - 8, yy - 2, 24, 10, 185, 170) 'グラフの
+                g.DrawArc(pen1b, xx + i - (stq.Length * 8) - 8, yy - 2, 24, 10, 185, 170) 'グラフの
             ElseIf VB.Left(st, 1) = "Æ" Then   '漢代を前提に置く必要もあることから符号を計画
                 ' "Æ" is a ± sign built from a "+" with a "-" drawn 10 px lower.
                 g.DrawString("+", fonttype1, Brushes.Black, xx + i + 3, yy - 2)   '+の図形を書く
@@ -394,7 +398,7 @@ Public Class Form53
                                     End If
                                 End If
                             Next
-                            If stpq.IndexOf("√") > 0 Then
+                            If stpq.IndexOf("√") >= 0 Then
                                 g.DrawLine(pen1b, x + ha, yy - 11, x + ha + (15 * sp) - 7, yy - 11) '同じ文字列の線分
                             End If
                             For yp = 0 To stpp1.Length - 1
@@ -553,6 +557,8 @@ Public Class Form53
             End If
             st = st.Remove(0, 1)
         Next
+        g5.Dispose()
+        img5.Dispose()
     End Sub
     '
     ''//////////////////////////////////////////////////////////////////////////////////////////
@@ -572,7 +578,7 @@ Public Class Form53
         i = 0 '幅
         j = 0 '字数：数
         For q = 1 To st.Length       '' st.Lengthは、文字Strの長さを 数値で返す
-            If VB.Left(st, 1) >= "a" And VB.Left(st, q) <= "z" Then  '半角のの計算
+            If VB.Left(st, 1) >= "a" And VB.Left(st, 1) <= "z" Then  '半角のの計算
                 g3.DrawString(VB.Left(st, 1), fonttype3, Brushes.Black, xx + i, yy - 6 + 2)
                 If VB.Left(st, 1) = "m" Or VB.Left(st, 1) = "w" Then
                     i = i + 22
@@ -651,7 +657,7 @@ Public Class Form53
                 g3.DrawString(stq, fonttype1, Brushes.Black, xx + i + 3, yy)   '漢代の数字
                 i = i + (stq.Length * 16)
                 j = j + stq.Length
-                g3.DrawArc(pen1b, i - (stq.Length * 8) - 8, yy - 2, 24, 10, 185, 170) 'グラフの
+                g3.DrawArc(pen1b, xx + i - (stq.Length * 8) - 8, yy - 2, 24, 10, 185, 170) 'グラフの
             ElseIf VB.Left(st, 1) = "Æ" Then   '漢代を前提に置く必要もあることから符号を計画
                 g3.DrawString("+", fonttype1, Brushes.Black, xx + i + 3, yy - 2)   '+の図形を書く
                 g3.DrawString("-", fonttype1, Brushes.Black, xx + i + 3, yy + 8)   '-の図形を書く
@@ -698,7 +704,7 @@ Public Class Form53
                             yp1 = 0
                             For yp = 0 To stpq.Length - 1
                                 If stpq.Substring(yp, 1) = "√" Then
-                                    g3.DrawString("√", fonttype1, Brushes.Black, tama, yy - 12)   '負の図形を書く
+                                    g3.DrawString("√", fonttype1, Brushes.Black, tama + ha, yy - 12)   '負の図形を書く
                                     yasu = tama + 15 + 5
                                     tama = tama + 15 + 2
                                     kusi = 6 'kusi:負だったことを認識
@@ -831,6 +837,8 @@ Public Class Form53
             End If
             st = st.Remove(0, 1)
         Next
+        g5.Dispose()
+        img5.Dispose()
     End Sub
     Private Sub PictureBox1_MouseClick(sender As Object, e As MouseEventArgs) Handles PictureBox1.MouseClick
         ' クリックしたとき メッセージボックスを表示する
