@@ -341,7 +341,7 @@ Public Class Form56
                                 End If
                             End If
                         Next
-                        If spst2.IndexOf("√") > 0 Then
+                        If spst2.IndexOf("√") >= 0 Then
                             g.DrawLine(pen1b, stl + i4, yy - 11, stl + i4 + 15 * i5 - 7, yy - 11)
                         End If
                         For r As Integer = 0 To spst3.Length - 1
@@ -485,6 +485,8 @@ Public Class Form56
             End If
             st = st.Remove(0, 1)
         Next
+        g11.Dispose()
+        img11.Dispose()
     End Sub
     ''' <summary>
     ''' Follows the same layout rules as gyou2 but draws onto g3 (img3). It has no Þ/Ý markers, and
@@ -500,7 +502,7 @@ Public Class Form56
         s1 = 0
         s2 = 0
         For j = 1 To st.Length
-            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, j) <= "z" Then
+            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, 1) <= "z" Then
                 g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, xx + s1, yy - 6 + 2)
                 If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
                     s1 += 22
@@ -624,7 +626,7 @@ Public Class Form56
                         lef4 = 0
                         For q As Integer = 0 To spst2.Length - 1
                             If spst2.Substring(q, 1) = "√" Then
-                                g3.DrawString("√", fonttype1, Brushes.Black, lef2, yy - 12)
+                                g3.DrawString("√", fonttype1, Brushes.Black, lef2 + i4, yy - 12)
                                 s4 = lef2 + 15 + 5
                                 lef2 += 15 + 2
                                 s3 = 6
