@@ -184,6 +184,8 @@ Public Class Form63
         gk.FillRectangle(Brushes.White, 0, 0, 30, 60)
         gk.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(imgk, xx - 10, yy - 13, 30, bai)
+        gk.Dispose()
+        imgk.Dispose()
     End Sub
     ''' <summary>
     ''' Same as kakko but draws onto g, the full sheet.
@@ -344,7 +346,7 @@ Public Class Form63
                                                         ' The 24×10 arc from 185° sweeping 170° passes
                                                         ' through 270°, so only the upper half of the
                                                         ' ellipse is drawn.
-                                                        g.DrawArc(pen1b, j - (ta.Length * 8) - 8, yy - 2, 24, 10, 185, 170)
+                                                        g.DrawArc(pen1b, xx + j - (ta.Length * 8) - 8, yy - 2, 24, 10, 185, 170)
                                                     Else
                                                         ' Stacks + over - to form ±. It is 17 px wide but
                                                         ' counts as one unit.
@@ -451,7 +453,7 @@ Public Class Form63
                                                                                                 End If
                                                                                             End If
                                                                                         Next
-                                                                                        If a.IndexOf("√") > 0 Then
+                                                                                        If a.IndexOf("√") >= 0 Then
                                                                                             ' The overbar is 15 px per character from the √
                                                                                             ' onward, minus 7. With a="2√3", counto is 2 and the
                                                                                             ' bar is 23 px long.
@@ -479,7 +481,6 @@ Public Class Form63
                                                                                                             g.DrawLine(pen1b, xx + j + 15 + (15 * (kc + 1)), 25 + yy - 9, xx + j + 15 + (15 * (kc + 1)) + 25, 25 + yy - 9)
                                                                                                         Else
                                                                                                             If zt = False Then
-                                                                                                                g.DrawString(b.Substring(kc, 1), fonttype1, Brushes.Black, xx + j + 5 + (15 * kc), 23 + yy - 12)
                                                                                                                 g.DrawString(b.Substring(kc, 1), fonttype1, Brushes.Black, xx + j + 5 + (15 * kc), 23 + yy - 12)
                                                                                                             Else
                                                                                                                 g.DrawString(b.Substring(kc, 1), fonttype1, Brushes.Black, xx + j + 5 + (15 * kc), 23 + yy - 8)
@@ -647,6 +648,8 @@ Public Class Form63
             ' the front.
             st = st.Remove(0, 1)
         Next
+        gk.Dispose()
+        imgk.Dispose()
     End Sub
     ''' <summary>
     ''' Uses the same markup as gyou2 but draws onto g3. It has no Þ/Ý handling, and its
@@ -749,7 +752,7 @@ Public Class Form63
                                                 g3.DrawString(ta, fonttype1, Brushes.Black, xx + j + 3, yy)
                                                 j = j + (ta.Length * 16)
                                                 i = i + ta.Length
-                                                g3.DrawArc(pen1b, j - (ta.Length * 8) - 8, yy - 2, 24, 10, 185, 170)
+                                                g3.DrawArc(pen1b, xx + j - (ta.Length * 8) - 8, yy - 2, 24, 10, 185, 170)
                                             Else
                                                 If Microsoft.VisualBasic.Left(st, 1) = "Æ" Then               '文字の表示 
                                                     g3.DrawString("+", fonttype1, Brushes.Black, xx + j + 3, yy - 2)
@@ -803,7 +806,7 @@ Public Class Form63
                                                                                 fc = 0
                                                                                 For jk = 0 To a.Length - 1
                                                                                     If a.Substring(jk, 1) = "√" Then
-                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, ac, yy - 12)
+                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, ac + oh, yy - 12)
                                                                                         cc = ac + 15 + 5
                                                                                         ac = ac + 15 + 2
                                                                                         bc = 6
