@@ -263,7 +263,7 @@ Public Class Form66
                 g.DrawString(fuc, fonttype1, Brushes.Black, xx + i + 3, yy)
                 i = i + fuc.Length * 16
                 ka = ka + fuc.Length
-                g.DrawArc(pen1b, i - fuc.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                g.DrawArc(pen1b, xx + i - fuc.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
             ElseIf Strings.Left(st, 1) = "Æ" Then
                 g.DrawString("+", fonttype1, Brushes.Black, xx + i + 3, yy - 2)
                 g.DrawString("-", fonttype1, Brushes.Black, xx + i + 3, yy + 8)
@@ -344,10 +344,10 @@ Public Class Form66
                             End If
                         End If
                     Next
-                    ' In this branch the overline is drawn only when the root is not the first
-                    ' numerator character. Its length comes from the number of characters from the
+                    ' In this branch the overline is drawn whenever the numerator holds a root.
+                    ' Its length comes from the number of characters from the
                     ' root to the end.
-                    If str.IndexOf("√") > 0 Then
+                    If str.IndexOf("√") >= 0 Then
                         g.DrawLine(pen1b, p7 + w1, yy - 11, p7 + w1 + 15 * n1 - 7, yy - 11)
                     End If
                     For b = 0 To sss.Length - 1
@@ -510,6 +510,8 @@ Public Class Form66
             End If
             st = st.Remove(0, 1)
         Next
+        g5.Dispose()
+        img5.Dispose()
     End Sub
     ''' <summary>
     ''' This uses the same markup as gyou2 but draws on g3, the 300x600 img3. It has no "Þ"/"Ý"
@@ -543,7 +545,7 @@ Public Class Form66
         i = 0
         ka = 0
         For su1 = 1 To st.Length
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, su1) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + i, yy - 6 + 2)
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     i = i + 22
@@ -621,7 +623,7 @@ Public Class Form66
                 g3.DrawString(fuc, fonttype1, Brushes.Black, xx + i + 3, yy)
                 i = i + fuc.Length * 16
                 ka = ka + fuc.Length
-                g3.DrawArc(pen1b, i - fuc.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                g3.DrawArc(pen1b, xx + i - fuc.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
             ElseIf Strings.Left(st, 1) = "Æ" Then
                 g3.DrawString("+", fonttype1, Brushes.Black, xx + i + 3, yy - 2)
                 g3.DrawString("-", fonttype1, Brushes.Black, xx + i + 3, yy + 8)
@@ -667,7 +669,7 @@ Public Class Form66
                     p6 = 0
                     For b = 0 To str.Length - 1
                         If str.Substring(b, 1) = "√" Then
-                            g3.DrawString("√", fonttype1, Brushes.Black, p1, yy - 12)
+                            g3.DrawString("√", fonttype1, Brushes.Black, p1 + w1, yy - 12)
                             p3 = p1 + 15 + 5
                             p1 = p1 + 15 + 2
                             p2 = 6
