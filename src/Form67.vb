@@ -149,6 +149,8 @@ Public Class Form67
         ga.FillRectangle(Brushes.White, 0, 0, 30, 60)
         ga.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(ka, xx - 10, yy - 13, 30, bai)
+        ga.Dispose()
+        ka.Dispose()
     End Sub
     Public Sub gkakko(ByVal xx As Integer, ByVal yy As Integer, ByVal bai As Integer)
         Dim ka As New Bitmap(30, 60)
@@ -156,6 +158,8 @@ Public Class Form67
         ga.FillRectangle(Brushes.White, 0, 0, 30, 60)
         ga.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(ka, xx - 10, yy - 13, 30, bai)
+        ga.Dispose()
+        ka.Dispose()
     End Sub
 
     ''' <summary>
@@ -452,7 +456,7 @@ Public Class Form67
                                 Me.g.DrawString("2", fonttype2, Brushes.Black, xx2 + 4, yy - 12)
                                 xx2 = xx2 + 10
                             ElseIf ys.Substring(yy2, 1) >= "a" And ys.Substring(yy2, 1) <= "z" Then
-                                Me.g.DrawString(ys.Substring(yy2, 1), fonttype3, Brushes.Black, xx2, yy - 12 - 5)
+                                Me.g.DrawString(ys.Substring(yy2, 1), fonttype3, Brushes.Black, xx2, yy - 12 - 5 + 2)
                                 xx2 = xx2 + 14
                             Else
                                 Me.g.DrawString(ys.Substring(yy2, 1), fonttype1, Brushes.Black, xx2, yy - 12)
@@ -546,6 +550,8 @@ Public Class Form67
             End If
             st = st.Remove(0, 1)
         Next
+        g.Dispose()
+        bmp.Dispose()
     End Sub
     '***************************************************************************************
     Sub gyou23(ByVal xx As Integer, ByVal yy As Integer, ByVal st As String, ByVal su As Integer)
@@ -580,7 +586,7 @@ Public Class Form67
         sp = 0
 
         For i = 1 To st.Length
-            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, i) <= "z" Then
+            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, 1) <= "z" Then
                 Me.g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, xx + ad, yy - 6 + 2)
                 If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
                     ad = ad + 22
@@ -708,7 +714,7 @@ Public Class Form67
                         Sp2 = 0
                         For yy2 = 0 To ys.Length - 1
                             If ys.Substring(yy2, 1) = "√" Then
-                                Me.g3.DrawString("√", fonttype1, Brushes.Black, xx2, yy - 12)
+                                Me.g3.DrawString("√", fonttype1, Brushes.Black, xx2 + syou, yy - 12)
                                 Wkx = xx2 + 15 + 5
                                 xx2 = xx2 + 15 + 2
                                 teban = 6
