@@ -946,6 +946,8 @@ Public Class Form13
 
         Next
 
+        g.Dispose()
+        img.Dispose()
     End Sub
 
     ''' <summary>

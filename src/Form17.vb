@@ -132,6 +132,8 @@ Public Class Form17
         g3.DrawImage(img, xx - 10, yy - 13, 30, bai)
 
 
+        g.Dispose()
+        img.Dispose()
     End Sub
     ''' <summary>
     ''' Same as kakko but on the page bitmap. Inside this Sub the local img and g hide the fields,
@@ -146,6 +148,8 @@ Public Class Form17
         Me.g.DrawImage(img, xx - 10, yy - 13, 30, bai)
 
 
+        g.Dispose()
+        img.Dispose()
     End Sub
     ''' <summary>
     ''' Draws one marked-up string onto the page bitmap img at (xx, yy). Markers pick math forms:
@@ -784,6 +788,8 @@ Public Class Form17
             End If
             st = st.Remove(0, 1)
         Next
+        gg.Dispose()
+        img.Dispose()
     End Sub
     ''' <summary>
     ''' The preview canvas, not the full-size page, goes on the clipboard. True keeps it there after

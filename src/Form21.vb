@@ -397,6 +397,8 @@ Public Class Form21
             End If
             st = st.Remove(0, 1)
         Next
+        ig.Dispose()
+        img.Dispose()
     End Sub
 
     ''' <summary>
@@ -685,6 +687,8 @@ Public Class Form21
             End If
             st = st.Remove(0, 1)
         Next
+        ig.Dispose()
+        img.Dispose()
     End Sub
 
     ''' <summary>

@@ -330,6 +330,8 @@ Public Class Form23
         gA.FillRectangle(Brushes.White, 0, 0, 30, 60)
         gA.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(bmA, xx - 10, yy - 13, 30, bai)
+        gA.Dispose()
+        bmA.Dispose()
     End Sub
     Public Sub gkakko(xx As Integer, yy As Integer, bai As Integer)
         Dim bmA As New Bitmap(30, 60)
@@ -337,6 +339,8 @@ Public Class Form23
         gA.FillRectangle(Brushes.White, 0, 0, 30, 60)
         gA.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(bmA, xx - 10, yy - 13, 30, bai)
+        gA.Dispose()
+        bmA.Dispose()
     End Sub
     ''' <summary>
     ''' Lays out one marked-up string as text on the page graphics g, starting at (xx, yy). Each
@@ -704,6 +708,8 @@ Public Class Form23
             End If
             st = st.Remove(0, 1)
         Next
+        g2.Dispose()
+        bm2.Dispose()
     End Sub
     ''' <summary>
     ''' Same token rules as gyou2, but drawn onto g3 (img3, 300x600), and without the Þ/Ý switches
@@ -979,6 +985,8 @@ Public Class Form23
             End If
             st = st.Remove(0, 1)
         Next
+        g2.Dispose()
+        bm2.Dispose()
     End Sub
     Public za(100) As String
     ''' <summary>

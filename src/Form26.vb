@@ -133,6 +133,8 @@ Public Class Form26
         g.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img, xx - 10, yy - 13, 30, bai)
+        g.Dispose()
+        img.Dispose()
     End Sub
     Public Sub gkakko(ByVal xx As Integer, ByVal yy As Integer, ByVal bai As Integer)
         ' Same as kakko, but it draws onto the page image. Me.g is needed because the local g
@@ -143,6 +145,8 @@ Public Class Form26
         g.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g.DrawString("{", fntc, Brushes.Black, 0, 0)
         Me.g.DrawImage(img, xx - 10, yy - 13, 30, bai)
+        g.Dispose()
+        img.Dispose()
     End Sub
     Public Shared Function LenB(ByVal stTarget As String) As Integer
         ' Counts 1 per half-width character and 2 per full-width one, which the layout uses to
@@ -564,6 +568,8 @@ Public Class Form26
             '
         Next
         '
+        tg.Dispose()
+        timg.Dispose()
     End Sub
     '
     Public Sub gyou23(ByVal xx As Integer, ByVal yy As Integer, ByVal st As String, ByVal su As Integer)
@@ -864,6 +870,8 @@ Public Class Form26
             st = st.Remove(0, 1)
         Next
 
+        g.Dispose()
+        img.Dispose()
     End Sub
     Private Sub PictureBox1_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseClick
         Dim result As DialogResult = MessageBox.Show("クリックボードにコピーしますか？", "",

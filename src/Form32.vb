@@ -844,6 +844,8 @@ Public Class Form32
 
             st = st.Remove(0, 1)
         Next
+        kg.Dispose()
+        kimg.Dispose()
     End Sub
     Private Sub PictureBox1_MouseClick(sender As Object, e As MouseEventArgs) Handles PictureBox1.MouseClick
         Dim result As DialogResult =

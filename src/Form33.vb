@@ -154,6 +154,8 @@ Public Class Form33
         g2.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g2.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img, xx - 10, yy - 13, 30, bai)
+        g2.Dispose()
+        img.Dispose()
     End Sub
     ''' <summary>
     ''' Same as kakko, but the brace goes onto the page through g.
@@ -164,6 +166,8 @@ Public Class Form33
         g2.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g2.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img, xx - 10, yy - 13, 30, bai)
+        g2.Dispose()
+        img.Dispose()
     End Sub
 
     ''' <summary>
@@ -921,6 +925,8 @@ Public Class Form33
             End If
             st = st.Remove(0, 1)
         Next
+        g7.Dispose()
+        img.Dispose()
     End Sub
     ''' <summary>
     ''' The clipboard receives PictureBox1.Image, which is the 610x908 preview, not the full

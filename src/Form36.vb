@@ -140,6 +140,8 @@ Public Class Form36
         ' The local img3 and g3 shadow the fields of the same name, so Me.g3 is needed to reach
         ' the 300×600 field bitmap. The brace is rendered at 30×60 and stretched to height bai.
         Me.g3.DrawImage(img3, xx - 10, yy - 13, 30, bai)
+        g3.Dispose()
+        img3.Dispose()
     End Sub
     ''' <summary>
     ''' Same brace as kakko, but drawn onto the page bitmap through g.
@@ -150,6 +152,8 @@ Public Class Form36
         g3.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g3.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img3, xx - 10, yy - 13, 30, bai)
+        g3.Dispose()
+        img3.Dispose()
     End Sub
     ''' <summary>
     ''' Draws marked-up text onto the page bitmap from (xx, yy). It wraps after su full-width
@@ -622,6 +626,8 @@ Public Class Form36
             End If
             st = st.Remove(0, 1)
         Next
+        g3.Dispose()
+        img3.Dispose()
     End Sub
     ''' <summary>
     ''' Same marker handling as gyou2, but drawn onto the 300×600 field img3 through g3, with img5
@@ -932,6 +938,8 @@ Public Class Form36
             End If
             st = st.Remove(0, 1)
         Next
+        g5.Dispose()
+        img5.Dispose()
     End Sub
 
     Private Sub PictureBox1_MouseClick(sender As Object, e As MouseEventArgs) Handles PictureBox1.MouseClick

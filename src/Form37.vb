@@ -134,6 +134,8 @@ Public Class Form37
         g3.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g3.DrawString("{", fntc, Brushes.Black, 0, 0)
         Me.g3.DrawImage(img3, xx - 10, yy - 13, 30, bai)
+        g3.Dispose()
+        img3.Dispose()
     End Sub
     ''' <summary>
     ''' Same brace as kakko, but it lands on the sheet g instead of img3.
@@ -144,6 +146,8 @@ Public Class Form37
         g3.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g3.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img3, xx - 10, yy - 13, 30, bai)
+        g3.Dispose()
+        img3.Dispose()
     End Sub
     ''' <summary>
     ''' Draws one marked-up answer string onto the full-size sheet g, starting at (xx, yy) and
@@ -561,6 +565,8 @@ Public Class Form37
             st = st.Remove(0, 1)
         Next i
 
+        g4.Dispose()
+        img4.Dispose()
     End Sub
 
     ''' <summary>
@@ -887,6 +893,8 @@ Public Class Form37
             st = st.Remove(0, 1)
         Next i
 
+        g4.Dispose()
+        img4.Dispose()
     End Sub
 
     Private Sub PictureBox1_MouseClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseClick

@@ -967,6 +967,8 @@ Public Class Form43
             End If
             st = st.Remove(0, 1)
         Next
+        g5.Dispose()
+        img5.Dispose()
     End Sub
 
 

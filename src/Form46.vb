@@ -132,6 +132,8 @@ Public Class Form46
         ' height bai on img3.
         Me.g3.DrawImage(img3, xx - 10, yy - 13, 30, bai)
 
+        g3.Dispose()
+        img3.Dispose()
     End Sub
     Sub gkakko(ByVal xx As Integer, ByVal yy As Integer, ByVal bai As Integer)
         Dim img3 As Bitmap = New Bitmap(30, 60) 'グラフィック領域
@@ -142,6 +144,8 @@ Public Class Form46
         ' The same brace tile, stretched to height bai onto the sheet.
         g.DrawImage(img3, xx - 10, yy - 13, 30, bai)
 
+        g3.Dispose()
+        img3.Dispose()
     End Sub
     ''' <summary>
     ''' Draws marked-up text st onto the sheet at (xx, yy), wrapping at su full-width characters per
@@ -498,6 +502,8 @@ Public Class Form46
             End If
             st = st.Remove(0, 1)
         Next
+        g3.Dispose()
+        img3.Dispose()
     End Sub
     ''' <summary>
     ''' Uses the same markup and wrap rule as gyou2, but draws through g3 into img3. It has no
@@ -763,6 +769,8 @@ Public Class Form46
             st = st.Remove(0, 1)
         Next
 
+        g5.Dispose()
+        img5.Dispose()
     End Sub
     Private Sub PictureBox1_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseClick
         '表示されているイメージをクリップボードにコピーする

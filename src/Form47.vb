@@ -146,6 +146,8 @@ Public Class Form47
     g33.DrawString("{", fntc, Brushes.Black, 0, 0)
     g3.DrawImage(img3, xx - 10, yy - 13, 30, bai)
 
+    g33.Dispose()
+    img3.Dispose()
   End Sub
 
   Sub gkakko(xx As Integer, yy As Integer, bai As Integer)
@@ -155,6 +157,8 @@ Public Class Form47
     g33.DrawString("{", fntc, Brushes.Black, 0, 0)
     g.DrawImage(img33, xx - 10, yy - 13, 30, bai)
 
+    g33.Dispose()
+    img33.Dispose()
   End Sub
 
   ''' <summary>

@@ -142,6 +142,8 @@ Public Class Form52
         g.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img, xx - 10, yy - 13, 30, bai)
 
+        g.Dispose()
+        img.Dispose()
     End Sub
     ''' <summary>
     ''' Same as kakko, but it draws on the page image.
@@ -154,6 +156,8 @@ Public Class Form52
         kg.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(kimg, xx - 10, yy - 13, 30, bai)
 
+        kg.Dispose()
+        kimg.Dispose()
     End Sub
     ''' <summary>
     ''' Lays out st from (xx, yy) on the page image, reading markers for fractions, roots, brackets
@@ -805,6 +809,8 @@ Public Class Form52
             End If
             st = st.Remove(0, 1)
         Next
+        kg.Dispose()
+        kimg.Dispose()
     End Sub
 
     ''' <summary>

@@ -139,6 +139,8 @@ Public Class Form56
         g2.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g2.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img2, xx - 10, yy - 13, 30, bai)
+        g2.Dispose()
+        img2.Dispose()
     End Sub
 
     Sub gkakko(ByVal xx As Integer, ByVal yy As Integer, ByVal bai As Integer) 'かっこの作製
@@ -147,6 +149,8 @@ Public Class Form56
         g2.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g2.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img2, xx - 10, yy - 13, 30, bai)
+        g2.Dispose()
+        img2.Dispose()
     End Sub
     Sub gyou2(ByVal xx As Integer, ByVal yy As Integer, ByVal st As String, ByVal su As Integer)
         Dim img11 As New Bitmap(50, 100)
@@ -745,6 +749,8 @@ Public Class Form56
             End If
             st = st.Remove(0, 1)
         Next
+        g11.Dispose()
+        img11.Dispose()
     End Sub
     ''' <summary>
     ''' Asks before copying the page image to the clipboard.

@@ -148,6 +148,8 @@ Public Class Form57
         ' The 30×60 brace is stretched to height bai, so bai = 120 doubles it. Its opaque white
         ' background covers what lies beneath.
         g3.DrawImage(img33, xx - 10, yy - 13, 30, bai)
+        g33.Dispose()
+        img33.Dispose()
     End Sub
 
     Sub gkakko(ByVal xx As Integer, ByVal yy As Integer, ByVal bai As Integer) '年 大括弧の処理
@@ -157,6 +159,8 @@ Public Class Form57
         g33.DrawString("{", fntc, Brushes.Black, 0, 0)
 
         g.DrawImage(img33, xx - 10, yy - 13, 30, bai)
+        g33.Dispose()
+        img33.Dispose()
     End Sub
     Sub gyou2(ByVal xx As Integer, ByVal yy As Integer, ByVal st As String, ByVal su As Integer) '問題
 
@@ -522,6 +526,8 @@ Public Class Form57
             End If
             st = st.Remove(0, 1)
         Next
+        g33.Dispose()
+        img33.Dispose()
     End Sub
 
     ''' <summary>
@@ -811,6 +817,8 @@ Public Class Form57
             End If
             st = st.Remove(0, 1)
         Next
+        g33.Dispose()
+        img33.Dispose()
     End Sub
 
     '図形をクリックするとクリップボードに移動する

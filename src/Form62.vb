@@ -164,6 +164,8 @@ Public Class Form62
         g44.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g44.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img44, xx - 10, yy - 13, 30, bai)
+        g44.Dispose()
+        img44.Dispose()
     End Sub
     ''' <summary>
     ''' Same as kakko but draws onto the page bitmap img.
@@ -174,6 +176,8 @@ Public Class Form62
         g44.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g44.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img44, xx - 10, yy - 13, 30, bai)
+        g44.Dispose()
+        img44.Dispose()
     End Sub
     ''' <summary>
     ''' Lays out st on the page bitmap from (xx, yy), 40 px per line, wrapping after su full-width
@@ -553,6 +557,8 @@ Public Class Form62
             End If
             st = st.Remove(0, 1) '最初から１文字を消す
         Next x1
+        g34.Dispose()
+        img34.Dispose()
     End Sub
 
 
@@ -841,6 +847,8 @@ Public Class Form62
             End If
             st = st.Remove(0, 1) '最初から１文字を消す
         Next x1
+        g34.Dispose()
+        img34.Dispose()
     End Sub
 
 

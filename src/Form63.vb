@@ -196,6 +196,8 @@ Public Class Form63
         gk.FillRectangle(Brushes.White, 0, 0, 30, 60)
         gk.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(imgk, xx - 10, yy - 13, 30, bai)
+        gk.Dispose()
+        imgk.Dispose()
     End Sub
     ''' <summary>
     ''' Draws a marked-up string onto the sheet starting at (xx, yy) and wraps it at a width set by
@@ -963,6 +965,8 @@ Public Class Form63
             End If
             st = st.Remove(0, 1)
         Next
+        g.Dispose()
+        img.Dispose()
     End Sub
     ''' <summary>
     ''' Any mouse button clicking anywhere on the preview brings up the prompt.

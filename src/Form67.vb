@@ -850,6 +850,8 @@ Public Class Form67
             End If
             st = st.Remove(0, 1)
         Next
+        g.Dispose()
+        bmp.Dispose()
     End Sub
 
     ''' <summary>
