@@ -343,7 +343,6 @@ Public Class Form11
                                     Else
                                         If moveset = False Then
                                             g.DrawString(ss2.Substring(ck, 1), fnt, Brushes.Black, xx + i + 5 + 15 * ck, shita + yy - 12)
-                                            g.DrawString(ss2.Substring(ck, 1), fnt, Brushes.Black, xx + i + 5 + 15 * ck, shita + yy - 12)
                                         Else
                                             g.DrawString(ss2.Substring(ck, 1), fnt, Brushes.Black, xx + i + 5 + 15 * ck, shita + yy - 8)
                                         End If
@@ -382,7 +381,7 @@ Public Class Form11
                                         x = x + 10
                                     Else
                                         If ss1.Substring(j, 1) >= "a" And ss1.Substring(j, 1) <= "z" Then
-                                            g.DrawString(ss1.Substring(j, 1), fntcc, Brushes.Black, x, yy - 12 - 5)
+                                            g.DrawString(ss1.Substring(j, 1), fntcc, Brushes.Black, x, yy - 12 - 5 + 2)
                                         Else
                                             g.DrawString(ss1.Substring(j, 1), fnt, Brushes.Black, x, yy - 12)
                                         End If
@@ -577,7 +576,7 @@ Public Class Form11
                 g3.DrawString(ss, fnt, Brushes.Black, xx + i + 3, yy)
                 i = i + ss.Length * 16
                 count = count + ss.Length
-                g3.DrawArc(pen1b, i - ss.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                g3.DrawArc(pen1b, xx + i - ss.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then
                 g3.DrawString("+", fnt, Brushes.Black, xx + i + 3, yy - 2)
                 g3.DrawString("-", fnt, Brushes.Black, xx + i + 3, yy + 8)

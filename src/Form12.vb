@@ -268,10 +268,9 @@ Public Class Form12
                                 If s1.Substring(s, 1) = "+" Or s1.Substring(s, 1) = "-" Then chcc1 = ch2 + 5 - 14
                             End If
                         Next
-                        ' The overline is drawn only when the root is not the numerator's first
-                        ' character. x2 counts the characters from the root to the end, at 15 px
-                        ' each.
-                        If s1.IndexOf("√") > 0 Then
+                        ' The overline is drawn whenever the numerator holds a root. x2 counts the
+                        ' characters from the root to the end, at 15 px each.
+                        If s1.IndexOf("√") >= 0 Then
                             g.DrawLine(pen1b, x1 + ch, yy - 11, x1 + ch + 15 * x2 - 7, yy - 11)
                         End If
                         For s = 0 To s2.Length - 1
@@ -289,7 +288,6 @@ Public Class Form12
                                 g.DrawLine(pen1b, xx + k + 15 + 15 * (s + 1), 25 + yy - 9, xx + k + 15 + 15 * (s + 1) + 25, 25 + yy - 9)
                             Else
                                 If kjt = False Then
-                                    g.DrawString(s2.Substring(s, 1), fonttype1, Brushes.Black, xx + k + 5 + 15 * s, 23 + yy - 12)
                                     g.DrawString(s2.Substring(s, 1), fonttype1, Brushes.Black, xx + k + 5 + 15 * s, 23 + yy - 12)
                                 Else
                                     g.DrawString(s2.Substring(s, 1), fonttype1, Brushes.Black, xx + k + 5 + 15 * s, 23 + yy - 8)
@@ -326,7 +324,7 @@ Public Class Form12
                                 ch2 = ch2 + 10
                             Else
                                 If s1.Substring(s, 1) >= "a" And s1.Substring(s, 1) <= "z" Then
-                                    g.DrawString(s1.Substring(s, 1), fonttype3, Brushes.Black, ch2, yy - 12 - 5)
+                                    g.DrawString(s1.Substring(s, 1), fonttype3, Brushes.Black, ch2, yy - 12 - 5 + 2)
                                 Else
                                     g.DrawString(s1.Substring(s, 1), fonttype1, Brushes.Black, ch2, yy - 12)
                                 End If

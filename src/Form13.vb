@@ -442,7 +442,6 @@ Public Class Form13
                                                                                                         Else
                                                                                                             If onna = False Then
                                                                                                                 g.DrawString(sts.Substring(j, 1), fonttype1, Brushes.Black, xx + sa + 5 + 15 * j, 23 + yy - 12)
-                                                                                                                g.DrawString(sts.Substring(j, 1), fonttype1, Brushes.Black, xx + sa + 5 + 15 * j, 23 + yy - 12)
                                                                                                             Else
                                                                                                                 g.DrawString(sts.Substring(j, 1), fonttype1, Brushes.Black, xx + sa + 5 + 15 * j, 23 + yy - 8)
                                                                                                             End If
@@ -488,7 +487,7 @@ Public Class Form13
                                                                                                         px = px + 10
                                                                                                     Else
                                                                                                         If stk.Substring(j, 1) >= "a" And stk.Substring(j, 1) <= "z" Then
-                                                                                                            g.DrawString(stk.Substring(j, 1), fonttype3, Brushes.Black, px, yy - 12 - 5)
+                                                                                                            g.DrawString(stk.Substring(j, 1), fonttype3, Brushes.Black, px, yy - 12 - 5 + 2)
                                                                                                         Else
                                                                                                             g.DrawString(stk.Substring(j, 1), fonttype1, Brushes.Black, px, yy - 12)
                                                                                                         End If

@@ -350,7 +350,6 @@ Public Class Form16
                         Else
                             If mae = False Then
                                 g.DrawString(pc1.Substring(i1, 1), fonttype1, Brushes.Black, xx + s + 5 + 15 * i1, 23 + yy - 12)
-                                g.DrawString(pc1.Substring(i1, 1), fonttype1, Brushes.Black, xx + s + 5 + 15 * i1, 23 + yy - 12)
                             Else
                                 g.DrawString(pc1.Substring(i1, 1), fonttype1, Brushes.Black, xx + s + 5 + 15 * i1, 23 + yy - 8)
                             End If
@@ -390,7 +389,7 @@ Public Class Form16
                             g.DrawString("2", fonttype2, Brushes.Black, hi2 + 4, yy - 12)
                             hi2 = hi2 + 10
                         ElseIf pc.Substring(k3, 1) >= "a" And pc.Substring(k3, 1) <= "z" Then
-                            g.DrawString(pc.Substring(k3, 1), fonttype3, Brushes.Black, hi2, yy - 12 - 5)
+                            g.DrawString(pc.Substring(k3, 1), fonttype3, Brushes.Black, hi2, yy - 12 - 5 + 2)
                             hi2 = hi2 + 14
                         Else
                             g.DrawString(pc.Substring(k3, 1), fonttype1, Brushes.Black, hi2, yy - 12)

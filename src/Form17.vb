@@ -378,7 +378,6 @@ Public Class Form17
                         Else
                             If kaso = False Then
                                 g.DrawString(moji2.Substring(qi, 1), fonttype1, Brushes.Black, xx + min1 + 5 + 15 * qi, 23 + yy - 12)
-                                g.DrawString(moji2.Substring(qi, 1), fonttype1, Brushes.Black, xx + min1 + 5 + 15 * qi, 23 + yy - 12)
                             Else
                                 g.DrawString(moji2.Substring(qi, 1), fonttype1, Brushes.Black, xx + min1 + 5 + 15 * qi, 23 + yy - 8)
                             End If
@@ -421,7 +420,7 @@ Public Class Form17
                             g.DrawString("2", fonttype2, Brushes.Black, msum3 + 4, yy - 12)
                             msum3 = msum3 + 10
                         ElseIf moji1.Substring(qi, 1) >= "a" And moji1.Substring(qi, 1) <= "z" Then
-                            g.DrawString(moji1.Substring(qi, 1), fonttype3, Brushes.Black, msum3, yy - 12 - 5)
+                            g.DrawString(moji1.Substring(qi, 1), fonttype3, Brushes.Black, msum3, yy - 12 - 5 + 2)
                             msum3 = msum3 + 14
                         Else
                             g.DrawString(moji1.Substring(qi, 1), fonttype1, Brushes.Black, msum3, yy - 12)

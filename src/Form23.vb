@@ -470,7 +470,7 @@ Public Class Form23
                 g.DrawString(htti, fonttype1, Brushes.Black, xx + mlng + 3, yy)
                 mlng = mlng + htti.Length * 16
                 moji = moji + htti.Length
-                g.DrawArc(pen1b, mlng - htti.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                g.DrawArc(pen1b, xx + mlng - htti.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
 
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then
                 g.DrawString("+", fonttype1, Brushes.Black, xx + mlng + 3, yy - 2)
@@ -562,9 +562,8 @@ Public Class Form23
                             End If
                         Next
 
-                        ' This overline is drawn only when √ is not the numerator's first
-                        ' character.
-                        If htti.IndexOf("√") > 0 Then
+                        ' This overline is drawn whenever the numerator holds a √.
+                        If htti.IndexOf("√") >= 0 Then
                             g.DrawLine(pen1b, xpos + xs, yy - 11, xpos + xs + 15 * rootlng - 7, yy - 11)
                         End If
 
@@ -585,7 +584,6 @@ Public Class Form23
                                 g.DrawLine(pen1b, xx + mlng + 15 + 15 * (j + 1), 25 + yy - 9, xx + mlng + 15 + 15 * (j + 1) + 25, 25 + yy - 9)
                             Else
                                 If rootson = False Then
-                                    g.DrawString(hj.Substring(j, 1), fonttype1, Brushes.Black, xx + mlng + 5 + 15 * j, 23 + yy - 12)
                                     g.DrawString(hj.Substring(j, 1), fonttype1, Brushes.Black, xx + mlng + 5 + 15 * j, 23 + yy - 12)
                                 Else
                                     g.DrawString(hj.Substring(j, 1), fonttype1, Brushes.Black, xx + mlng + 5 + 15 * j, 23 + yy - 8)
@@ -624,7 +622,7 @@ Public Class Form23
                                 posx = posx + 10
                             Else
                                 If htti.Substring(j, 1) >= "a" And htti.Substring(j, 1) <= "z" Then
-                                    g.DrawString(htti.Substring(j, 1), fonttype3, Brushes.Black, posx, yy - 12 - 5)
+                                    g.DrawString(htti.Substring(j, 1), fonttype3, Brushes.Black, posx, yy - 12 - 5 + 2)
                                 Else
                                     g.DrawString(htti.Substring(j, 1), fonttype1, Brushes.Black, posx, yy - 12)
                                 End If
@@ -741,7 +739,7 @@ Public Class Form23
         moji = 0
         For i = 1 To st.Length
 
-            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, i) <= "z" Then
+            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, 1) <= "z" Then
                 g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, xx + mlng, yy - 6 + 2)
                 If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
                     mlng = mlng + 22
@@ -815,7 +813,7 @@ Public Class Form23
                 g3.DrawString(htti, fonttype1, Brushes.Black, xx + mlng + 3, yy)
                 mlng = mlng + htti.Length * 16
                 moji = moji + htti.Length
-                g3.DrawArc(pen1b, mlng - htti.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                g3.DrawArc(pen1b, xx + mlng - htti.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then
                 g3.DrawString("+", fonttype1, Brushes.Black, xx + mlng + 3, yy - 2)
                 g3.DrawString("-", fonttype1, Brushes.Black, xx + mlng + 3, yy + 8)

@@ -326,7 +326,7 @@ Public Class Form26
                 g.DrawString(s1, fonttype1, Brushes.Black, xx + xx1 + 3, yy)
                 xx1 = xx1 + s1.Length * 16
                 yy1 = yy1 + s1.Length
-                g.DrawArc(pen1b, xx1 - s1.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                g.DrawArc(pen1b, xx + xx1 - s1.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
                 '
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then
                 'プラマイ
@@ -421,7 +421,7 @@ Public Class Form26
                             End If
                         End If
                     Next
-                    If s1.IndexOf("√") > 0 Then
+                    If s1.IndexOf("√") >= 0 Then
                         g.DrawLine(pen1b, hh5 + hh, yy - 11, hh5 + hh + 15 * hh6 - 7, yy - 11) '線を引く
                     End If
                     For jj = 0 To s2.Length - 1
@@ -439,7 +439,6 @@ Public Class Form26
                             g.DrawLine(pen1b, xx + xx1 + 15 + 15 * (jj + 1), 25 + yy - 9, xx + xx1 + 15 + 15 * (jj + 1) + 25, 25 + yy - 9)
                         Else
                             If ss = False Then
-                                g.DrawString(s2.Substring(jj, 1), fonttype1, Brushes.Black, xx + xx1 + 5 + 15 * jj, 23 + yy - 12)
                                 g.DrawString(s2.Substring(jj, 1), fonttype1, Brushes.Black, xx + xx1 + 5 + 15 * jj, 23 + yy - 12)
                             Else
                                 g.DrawString(s2.Substring(jj, 1), fonttype1, Brushes.Black, xx + xx1 + 5 + 15 * jj, 23 + yy - 8)
@@ -480,7 +479,7 @@ Public Class Form26
                             xx2 = xx2 + 10
                         Else
                             If s1.Substring(ii, 1) >= "a" And s1.Substring(ii, 1) <= "z" Then
-                                g.DrawString(s1.Substring(ii, 1), fonttype3, Brushes.Black, xx2, yy - 12 - 5)
+                                g.DrawString(s1.Substring(ii, 1), fonttype3, Brushes.Black, xx2, yy - 12 - 5 + 2)
                             Else
                                 g.DrawString(s1.Substring(ii, 1), fonttype1, Brushes.Black, xx2, yy - 12)
                             End If
@@ -590,7 +589,7 @@ Public Class Form26
         '
         For i = 1 To st.Length
             '
-            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, i) <= "z" Then
+            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, 1) <= "z" Then
                 g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, xx + xx1, yy - 6 + 2)
                 If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
                     xx1 = xx1 + 22
@@ -686,7 +685,7 @@ Public Class Form26
                 g3.DrawString(s1, fonttype1, Brushes.Black, xx + xx1 + 3, yy)
                 xx1 = xx1 + s1.Length * 16
                 yy1 = yy1 + s1.Length
-                g3.DrawArc(pen1b, xx1 - s1.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                g3.DrawArc(pen1b, xx + xx1 - s1.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
                 '
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then
                 'プラマイ

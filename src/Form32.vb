@@ -416,7 +416,6 @@ Public Class Form32
                             Else
                                 If shita = False Then
                                     g.DrawString(kk.Substring(i1, 1), fonttype1, Brushes.Black, xx + aa + 5 + 15 * i1, 23 + yy - 12)
-                                    g.DrawString(kk.Substring(i1, 1), fonttype1, Brushes.Black, xx + aa + 5 + 15 * i1, 23 + yy - 12)
                                 Else
 
                                     g.DrawString(kk.Substring(i1, 1), fonttype1, Brushes.Black, xx + aa + 5 + 15 * i1, 23 + yy - 8)

@@ -445,7 +445,6 @@ Public Class Form33
                                                                                                         Else
                                                                                                             If flg = False Then
                                                                                                                 g.DrawString(ok2.Substring(loop2, 1), fonttype1, Brushes.Black, xx + yil + 5 + 15 * loop2, 23 + yy - 12)
-                                                                                                                g.DrawString(ok2.Substring(loop2, 1), fonttype1, Brushes.Black, xx + yil + 5 + 15 * loop2, 23 + yy - 12)
                                                                                                             Else
                                                                                                                 g.DrawString(ok2.Substring(loop2, 1), fonttype1, Brushes.Black, xx + yil + 5 + 15 * loop2, 23 + yy - 8)
                                                                                                             End If
@@ -495,7 +494,7 @@ Public Class Form33
                                                                                                         x = x + 10
                                                                                                     Else
                                                                                                         If ok1.Substring(loop2, 1) >= "a" And ok1.Substring(loop2, 1) <= "z" Then
-                                                                                                            g.DrawString(ok1.Substring(loop2, 1), fonttype3, Brushes.Black, x, yy - 12 - 5)
+                                                                                                            g.DrawString(ok1.Substring(loop2, 1), fonttype3, Brushes.Black, x, yy - 12 - 5 + 2)
                                                                                                         Else
                                                                                                             g.DrawString(ok1.Substring(loop2, 1), fonttype1, Brushes.Black, x, yy - 12)
                                                                                                         End If

@@ -449,7 +449,6 @@ Public Class Form36
                                                                                                             Else
                                                                                                                 If flg = False Then
                                                                                                                     g.DrawString(mozi2.Substring(m, 1), fonttype1, Brushes.Black, xx + t + 5 + 15 * m, (23 + yy - 12))
-                                                                                                                    g.DrawString(mozi2.Substring(m, 1), fonttype1, Brushes.Black, xx + t + 5 + 15 * m, (23 + yy - 12))
                                                                                                                 Else
                                                                                                                     g.DrawString(mozi2.Substring(m, 1), fonttype1, Brushes.Black, xx + t + 5 + 15 * m, (23 + yy - 8))
                                                                                                                 End If
@@ -499,7 +498,7 @@ Public Class Form36
                                                                                                             mozi3 = mozi3 + 10
                                                                                                         Else
                                                                                                             If mozi1.Substring(n, 1) >= "a" And mozi1.Substring(n, 1) <= "z" Then
-                                                                                                                g.DrawString(mozi1.Substring(n, 1), fonttype3, Brushes.Black, mozi3, (yy - 12 - 5))
+                                                                                                                g.DrawString(mozi1.Substring(n, 1), fonttype3, Brushes.Black, mozi3, (yy - 12 - 5 + 2))
                                                                                                             Else
                                                                                                                 g.DrawString(mozi1.Substring(n, 1), fonttype1, Brushes.Black, mozi3, yy - 12)
                                                                                                             End If

@@ -422,7 +422,6 @@ Public Class Form37
                                 '（分母）後分
                                 If ruut = False Then
                                     g.DrawString(string2.Substring(j, 1), fonttype1, Brushes.Black, xx + len1 + 5 + 15 * j, 23 + yy - 12)
-                                    g.DrawString(string2.Substring(j, 1), fonttype1, Brushes.Black, xx + len1 + 5 + 15 * j, 23 + yy - 12)
                                 Else
                                     g.DrawString(string2.Substring(j, 1), fonttype1, Brushes.Black, xx + len1 + 5 + 15 * j, 23 + yy - 8)
                                 End If
@@ -464,7 +463,7 @@ Public Class Form37
                                 len6 = len6 + 10
                             Else
                                 If string1.Substring(j, 1) >= "a" And string1.Substring(j, 1) <= "z" Then
-                                    g.DrawString(string1.Substring(j, 1), fonttype3, Brushes.Black, len6, yy - 12 - 5)
+                                    g.DrawString(string1.Substring(j, 1), fonttype3, Brushes.Black, len6, yy - 12 - 5 + 2)
                                 Else
                                     g.DrawString(string1.Substring(j, 1), fonttype1, Brushes.Black, len6, yy - 12)
                                 End If

@@ -160,7 +160,7 @@ Public Class Form41
                 g.DrawString(ss, fnt, Brushes.Black, xx + i + 3, yy)
                 i = i + ss.Length * 16
                 count = count + ss.Length
-                g.DrawArc(pen1b, i - ss.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                g.DrawArc(pen1b, xx + i - ss.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then
                 g.DrawString("+", fnt, Brushes.Black, xx + i + 3, yy - 2)
                 g.DrawString("-", fnt, Brushes.Black, xx + i + 3, yy + 8)
@@ -245,7 +245,7 @@ Public Class Form41
                                     End If
                                 End If
                             Next
-                            If ss1.IndexOf("√") > 0 Then
+                            If ss1.IndexOf("√") >= 0 Then
                                 g.DrawLine(pen1b, xr + xhihuku, yy - 11, xr + xhihuku + 15 * len1 - 7, yy - 11)
                             End If
                             shita = 23
@@ -265,7 +265,6 @@ Public Class Form41
                                         g.DrawLine(pen1b, xx + i + 15 + 15 * (ck + 1), shita + 2 + yy - 9, xx + i + 15 + 15 * (ck + 1) + 25, shita + 2 + yy - 9)
                                     Else
                                         If moveset = False Then
-                                            g.DrawString(ss2.Substring(ck, 1), fnt, Brushes.Black, xx + i + 5 + 15 * ck, shita + yy - 12)
                                             g.DrawString(ss2.Substring(ck, 1), fnt, Brushes.Black, xx + i + 5 + 15 * ck, shita + yy - 12)
                                         Else
                                             g.DrawString(ss2.Substring(ck, 1), fnt, Brushes.Black, xx + i + 5 + 15 * ck, shita + yy - 8)
@@ -305,7 +304,7 @@ Public Class Form41
                                         x = x + 10
                                     Else
                                         If ss1.Substring(j, 1) >= "a" And ss1.Substring(j, 1) <= "z" Then
-                                            g.DrawString(ss1.Substring(j, 1), fntcc, Brushes.Black, x, yy - 12 - 5)
+                                            g.DrawString(ss1.Substring(j, 1), fntcc, Brushes.Black, x, yy - 12 - 5 + 2)
                                         Else
                                             g.DrawString(ss1.Substring(j, 1), fnt, Brushes.Black, x, yy - 12)
                                         End If
@@ -500,7 +499,7 @@ Public Class Form41
                 g3.DrawString(ss, fnt, Brushes.Black, xx + i + 3, yy)
                 i = i + ss.Length * 16
                 count = count + ss.Length
-                g3.DrawArc(pen1b, i - ss.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                g3.DrawArc(pen1b, xx + i - ss.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then
                 g3.DrawString("+", fnt, Brushes.Black, xx + i + 3, yy - 2)
                 g3.DrawString("-", fnt, Brushes.Black, xx + i + 3, yy + 8)

@@ -375,7 +375,7 @@ Public Class Form42
                             End If
                         End If
                     Next
-                    If st1.IndexOf("√") > 0 Then
+                    If st1.IndexOf("√") >= 0 Then
                         g.DrawLine(pen1b, hhz + hhz1, yy - 11, hhz + hhz1 + 15 * ff - 7, yy - 11)
                     End If
                     For f As Integer = 0 To st2.Length - 1
@@ -396,7 +396,6 @@ Public Class Form42
                             ' The flag is not cleared at the end of a fraction, so it holds for
                             ' later fractions until Ý.
                             If fra = False Then
-                                g.DrawString(st2.Substring(f, 1), fonttype1, Brushes.Black, xx + tt + 5 + 15 * f, 23 + yy - 12)
                                 g.DrawString(st2.Substring(f, 1), fonttype1, Brushes.Black, xx + tt + 5 + 15 * f, 23 + yy - 12)
                             Else
                                 g.DrawString(st2.Substring(f, 1), fonttype1, Brushes.Black, xx + tt + 5 + 15 * f, 23 + yy - 8)
@@ -438,7 +437,7 @@ Public Class Form42
                                 hh = hh + 10
                             Else
                                 If st1.Substring(f, 1) >= "a" And st1.Substring(f, 1) <= "z" Then
-                                    g.DrawString(st1.Substring(f, 1), fonttype3, Brushes.Black, hh, yy - 12 - 5)
+                                    g.DrawString(st1.Substring(f, 1), fonttype3, Brushes.Black, hh, yy - 12 - 5 + 2)
                                 Else
                                     g.DrawString(st1.Substring(f, 1), fonttype1, Brushes.Black, hh, yy - 12)
                                 End If
@@ -560,7 +559,7 @@ Public Class Form42
         tt = 0
         ss = 0
         For i1 As Integer = 1 To st.Length
-            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, i1) <= "z" Then
+            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, 1) <= "z" Then
                 g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, xx + tt, yy - 6 + 2)
                 If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
                     tt += 22

@@ -475,7 +475,6 @@ Public Class Form43
                                                                                                         Else
                                                                                                             If saku = False Then
                                                                                                                 g.DrawString(ge.Substring(ka2, 1), fonttype1, Brushes.Black, xx + hh1 + 5 + 15 * ka2, 23 + yy - 12)
-                                                                                                                g.DrawString(ge.Substring(ka2, 1), fonttype1, Brushes.Black, xx + hh1 + 5 + 15 * ka2, 23 + yy - 12)
                                                                                                             Else
                                                                                                                 g.DrawString(ge.Substring(ka2, 1), fonttype1, Brushes.Black, xx + hh1 + 5 + 15 * ka2, 23 + yy - 8)
                                                                                                             End If

@@ -349,7 +349,7 @@ Public Class Form46
                                 End If
                             End If
                         Next
-                        If lq.IndexOf("√") > 0 Then
+                        If lq.IndexOf("√") >= 0 Then
                             g.DrawLine(pen1b, w1 + len2, yy - 11, w1 + len2 + 15 * len11 - 7, yy - 11)
                         End If
                         For j = 0 To lr.Length - 1
@@ -371,7 +371,6 @@ Public Class Form46
                                 g.DrawLine(pen1b, xx + len1 + 15 + 15 * (j + 1), 25 + yy - 9, xx + len1 + 15 + 15 * (j + 1) + 25, 25 + yy - 9)
                             Else
                                 If gyou = False Then
-                                    g.DrawString(lr.Substring(j, 1), fonttype1, Brushes.Black, xx + len1 + 5 + 15 * j, 23 + yy - 12)
                                     g.DrawString(lr.Substring(j, 1), fonttype1, Brushes.Black, xx + len1 + 5 + 15 * j, 23 + yy - 12)
                                 Else
                                     g.DrawString(lr.Substring(j, 1), fonttype1, Brushes.Black, xx + len1 + 5 + 15 * j, 23 + yy - 8)
@@ -410,7 +409,7 @@ Public Class Form46
                                 wk1 = wk1 + 10
                             Else
                                 If lq.Substring(j, 1) >= "a" And lq.Substring(j, 1) <= "z" Then
-                                    g.DrawString(lq.Substring(j, 1), fonttype3, Brushes.Black, wk1, yy - 12 - 5)
+                                    g.DrawString(lq.Substring(j, 1), fonttype3, Brushes.Black, wk1, yy - 12 - 5 + 2)
                                 Else
                                     g.DrawString(lq.Substring(j, 1), fonttype1, Brushes.Black, wk1, yy - 12)
                                 End If
@@ -519,7 +518,7 @@ Public Class Form46
         len1 = 0
         space1 = 0
         For i = 1 To st.Length
-            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, i) <= "z" Then  '[a/b]****
+            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, 1) <= "z" Then  '[a/b]****
                 g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, xx + len1, yy - 6 + 2)
                 If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
                     len1 = len1 + 22
@@ -600,7 +599,7 @@ Public Class Form46
                 g3.DrawString(lr, fonttype1, Brushes.Black, xx + len1 + 3, yy)
                 len1 = len1 + lr.Length * 16
                 space1 = space1 + lr.Length
-                g3.DrawArc(pen1b, len1 - lr.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                g3.DrawArc(pen1b, xx + len1 - lr.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then    '...............*****
                 g3.DrawString("+", fonttype1, Brushes.Black, xx + len1 + 3, yy - 2)
                 g3.DrawString("-", fonttype1, Brushes.Black, xx + len1 + 3, yy + 8)

@@ -435,7 +435,6 @@ Public Class Form47
 
                 If flag = False Then
                   g.DrawString(gew2.Substring(gewz2, 1), fonttype1, Brushes.Black, xx + aa + 5 + 15 * (gewz2), 23 + yy - 12)
-                  g.DrawString(gew2.Substring(gewz2, 1), fonttype1, Brushes.Black, xx + aa + 5 + 15 * (gewz2), 23 + yy - 12)
 
                 Else
                   g.DrawString(gew2.Substring(gewz2, 1), fonttype1, Brushes.Black, xx + aa + 5 + 15 * (gewz2), 23 + yy - 8)
@@ -483,7 +482,7 @@ Public Class Form47
                 gewz1 = gewz1 + 10
 
               ElseIf gew1.Substring(s1, 1) >= "a" And gew1.Substring(s1, 1) <= "z" Then
-                g.DrawString(gew1.Substring(s1, 1), fonttype3, Brushes.Black, gewz1, yy - 12 - 5)
+                g.DrawString(gew1.Substring(s1, 1), fonttype3, Brushes.Black, gewz1, yy - 12 - 5 + 2)
                 gewz1 = gewz1 + 14
 
               Else

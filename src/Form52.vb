@@ -393,7 +393,6 @@ Public Class Form52
                         Else
                             If flag = False Then
                                 g.DrawString(num2.Substring(t, 1), fonttype1, Brushes.Black, xx + i + 5 + 15 * t, 23 + yy - 12)
-                                g.DrawString(num2.Substring(t, 1), fonttype1, Brushes.Black, xx + i + 5 + 15 * t, 23 + yy - 12)
 
                             Else
                                 g.DrawString(num2.Substring(t, 1), fonttype1, Brushes.Black, xx + i + 5 + 15 * t, 23 + yy - 8)
@@ -432,7 +431,7 @@ Public Class Form52
                             title = title + 10
                         Else
                             If num.Substring(t, 1) >= "a" And num.Substring(t, 1) <= "z" Then
-                                g.DrawString(num.Substring(t, 1), fonttype3, Brushes.Black, title, yy - 12 - 5)
+                                g.DrawString(num.Substring(t, 1), fonttype3, Brushes.Black, title, yy - 12 - 5 + 2)
                             Else
                                 g.DrawString(num.Substring(t, 1), fonttype1, Brushes.Black, title, yy - 12)
                             End If

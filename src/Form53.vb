@@ -420,7 +420,6 @@ Public Class Form53
                                             Else
                                                 If roota = False Then
                                                     g.DrawString(stpp1.Substring(yp, 1), fonttype1, Brushes.Black, xx + i + 5 + (15 * yp), 23 + yy - 12) ' 1字
-                                                    g.DrawString(stpp1.Substring(yp, 1), fonttype1, Brushes.Black, xx + i + 5 + (15 * yp), 23 + yy - 12) ' 1字
                                                 Else
                                                     g.DrawString(stpp1.Substring(yp, 1), fonttype1, Brushes.Black, xx + i + 5 + (15 * yp), 23 + yy - 8) ' 1字
                                                 End If
@@ -459,7 +458,7 @@ Public Class Form53
                                     tama = tama + 10
                                 Else
                                     If stpq.Substring(yp, 1) >= "a" And stpq.Substring(yp, 1) <= "z" Then
-                                        g.DrawString(stpq.Substring(yp, 1), fonttype3, Brushes.Black, tama, yy - 12 - 5) ' 題を記入
+                                        g.DrawString(stpq.Substring(yp, 1), fonttype3, Brushes.Black, tama, yy - 12 - 5 + 2) ' 題を記入
                                     Else
                                         g.DrawString(stpq.Substring(yp, 1), fonttype1, Brushes.Black, tama, yy - 12) ' 題を記入
                                     End If

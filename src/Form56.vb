@@ -364,7 +364,6 @@ Public Class Form56
                             Else
                                 If fla = False Then
                                     g.DrawString(spst3.Substring(r, 1), fonttype1, Brushes.Black, xx + s1 + 5 + 15 * r, 23 + yy - 12)
-                                    g.DrawString(spst3.Substring(r, 1), fonttype1, Brushes.Black, xx + s1 + 5 + 15 * r, 23 + yy - 12)
                                 Else
                                     g.DrawString(spst3.Substring(r, 1), fonttype1, Brushes.Black, xx + s1 + 5 + 15 * r, 23 + yy - 8)
                                 End If
@@ -404,7 +403,7 @@ Public Class Form56
                                 g.DrawString("2", fonttype2, Brushes.Black, lef2 + 4, yy - 12)
                                 lef2 += 10
                             ElseIf spst2.Substring(q, 1) >= "a" And spst2.Substring(q, 1) <= "z" Then
-                                g.DrawString(spst2.Substring(q, 1), fonttype3, Brushes.Black, lef2, yy - 12 - 5)
+                                g.DrawString(spst2.Substring(q, 1), fonttype3, Brushes.Black, lef2, yy - 12 - 5 + 2)
                                 lef2 += 14
                             Else
                                 g.DrawString(spst2.Substring(q, 1), fonttype1, Brushes.Black, lef2, yy - 12)

@@ -288,7 +288,7 @@ Public Class Form57
                 g.DrawString(s22, fonttype1, Brushes.Black, xx + x + 3, yy)
                 x = x + s22.Length * 16
                 y = y + s22.Length
-                g.DrawArc(pen1b, x - s22.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                g.DrawArc(pen1b, xx + x - s22.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then
                 ' Draws + over - as one stacked sign, 17 px wide.
                 g.DrawString("+", fonttype1, Brushes.Black, xx + x + 3, yy - 2)
@@ -372,7 +372,7 @@ Public Class Form57
                                 End If
                             End If
                         Next l
-                        If s22.IndexOf("√") > 0 Then
+                        If s22.IndexOf("√") >= 0 Then
                             g.DrawLine(pen1b, s24 + sx, yy - 11, s24 + sx + 15 * l1 - 7, yy - 11)
                         End If
 
@@ -397,7 +397,6 @@ Public Class Form57
                                 ' Denominator characters sit 23 px below the numerator. The bar
                                 ' lies between them at yy + 13.
                                 If subscript = False Then
-                                    g.DrawString(s23.Substring(l, 1), fonttype1, Brushes.Black, xx + x + 5 + 15 * l, 23 + yy - 12)
                                     g.DrawString(s23.Substring(l, 1), fonttype1, Brushes.Black, xx + x + 5 + 15 * l, 23 + yy - 12)
                                 Else
                                     g.DrawString(s23.Substring(l, 1), fonttype1, Brushes.Black, xx + x + 5 + 15 * l, 23 + yy - 8)
@@ -434,7 +433,7 @@ Public Class Form57
                                 g.DrawString("2", fonttype2, Brushes.Black, sy + 4, yy - 12)
                                 sy = sy + 10
                             ElseIf s22.Substring(l, 1) >= "a" And s22.Substring(l, 1) <= "z" Then
-                                g.DrawString(s22.Substring(l, 1), fonttype3, Brushes.Black, sy, yy - 12 - 5)
+                                g.DrawString(s22.Substring(l, 1), fonttype3, Brushes.Black, sy, yy - 12 - 5 + 2)
                                 sy = sy + 14
                             Else
                                 g.DrawString(s22.Substring(l, 1), fonttype1, Brushes.Black, sy, yy - 12)
@@ -566,7 +565,7 @@ Public Class Form57
         x = 0
         y = 0
         For i = 1 To st.Length
-            If (Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, i) <= "z") Then
+            If (Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, 1) <= "z") Then
                 g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, xx + x, yy - 6 + 2)
                 '縦幅入れる
                 If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
@@ -645,7 +644,7 @@ Public Class Form57
                 g3.DrawString(s22, fonttype1, Brushes.Black, xx + x + 3, yy)
                 x = x + s22.Length * 16
                 y = y + s22.Length
-                g3.DrawArc(pen1b, x - s22.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                g3.DrawArc(pen1b, xx + x - s22.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then
                 g3.DrawString("+", fonttype1, Brushes.Black, xx + x + 3, yy - 2)
                 g3.DrawString("-", fonttype1, Brushes.Black, xx + x + 3, yy + 8)

@@ -321,7 +321,7 @@ Public Class Form62
                 g.DrawString(zz1, fonttype1, Brushes.Black, CSng(xx + zengw + 3), CSng(yy))
                 zengw = zengw + zz1.Length * 16
                 zengw2 = zengw2 + zz1.Length
-                g.DrawArc(pen1b, zengw - zz1.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                g.DrawArc(pen1b, xx + zengw - zz1.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then '複合数
                 ' Draws + above - as a single 17 px sign.
                 g.DrawString("+", fonttype1, Brushes.Black, CSng(xx + zengw + 3), CSng(yy - 2))
@@ -411,9 +411,9 @@ Public Class Form62
                             End If
                         End If
                     Next
-                    ' In this branch the overline is drawn only when √ is not the first numerator
-                    ' character. It spans 15 px per character from the √ onward, less 7.
-                    If zz1.IndexOf("√") > 0 Then
+                    ' In this branch the overline is drawn whenever the numerator holds a √. It spans
+                    ' 15 px per character from the √ onward, less 7.
+                    If zz1.IndexOf("√") >= 0 Then
                         g.DrawLine(pen1b, CSng(lnn2 + offset), CSng(yy - 11), CSng(lnn2 + offset + 15 * zz3 - 7), CSng(yy - 11))
                     End If
                     For i1 = 0 To zz2.Length - 1
@@ -431,7 +431,6 @@ Public Class Form62
                             g.DrawLine(pen1b, CSng(xx + zengw + 15 + 15 * (i1 + 1)), CSng(25 + yy - 9), CSng(xx + zengw + 15 + 15 * (i1 + 1) + 25), CSng(25 + yy - 9))
                         Else
                             If rui = False Then
-                                g.DrawString(zz2.Substring(i1, 1), fonttype1, Brushes.Black, CSng(xx + zengw + 5 + 15 * i1), CSng(23 + yy - 12))
                                 g.DrawString(zz2.Substring(i1, 1), fonttype1, Brushes.Black, CSng(xx + zengw + 5 + 15 * i1), CSng(23 + yy - 12))
                             Else
                                 g.DrawString(zz2.Substring(i1, 1), fonttype1, Brushes.Black, CSng(xx + zengw + 5 + 15 * i1), CSng(23 + yy - 8))
@@ -472,7 +471,7 @@ Public Class Form62
                             lnn = lnn + 10 '全角 
                         Else
                             If zz1.Substring(i1, 1) >= "a" And zz1.Substring(i1, 1) <= "z" Then
-                                g.DrawString(zz1.Substring(i1, 1), fonttype3, Brushes.Black, CSng(lnn), CSng(yy - 12 - 5))
+                                g.DrawString(zz1.Substring(i1, 1), fonttype3, Brushes.Black, CSng(lnn), CSng(yy - 12 - 5 + 2))
                             Else
                                 g.DrawString(zz1.Substring(i1, 1), fonttype1, Brushes.Black, CSng(lnn), CSng(yy - 12))
                             End If
@@ -594,7 +593,7 @@ Public Class Form62
         zengw = 0  '全角幅
         zengw2 = 0  '全角幅
         For x1 = 1 To st.Length '全体文字数
-            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, x1) <= "z" Then
+            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, 1) <= "z" Then
                 g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, CSng(xx + zengw), CSng(yy - 6 + 2))
                 If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
                     zengw = zengw + 22
@@ -674,7 +673,7 @@ Public Class Form62
                 g3.DrawString(zz1, fonttype1, Brushes.Black, CSng(xx + zengw + 3), CSng(yy))
                 zengw = zengw + zz1.Length * 16
                 zengw2 = zengw2 + zz1.Length
-                g3.DrawArc(pen1b, zengw - zz1.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
+                g3.DrawArc(pen1b, xx + zengw - zz1.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then '複合数
                 g3.DrawString("+", fonttype1, Brushes.Black, CSng(xx + zengw + 3), CSng(yy - 2))
                 g3.DrawString("-", fonttype1, Brushes.Black, CSng(xx + zengw + 3), CSng(yy + 8))

@@ -530,7 +530,7 @@ Public Class Form63
                                                                                                         ac = ac + 10
                                                                                                     Else
                                                                                                         If a.Substring(jk, 1) >= "a" And a.Substring(jk, 1) <= "z" Then  ' 数式
-                                                                                                            g.DrawString(a.Substring(jk, 1), fonttype3, Brushes.Black, ac, yy - 12 - 5)
+                                                                                                            g.DrawString(a.Substring(jk, 1), fonttype3, Brushes.Black, ac, yy - 12 - 5 + 2)
                                                                                                         Else
                                                                                                             g.DrawString(a.Substring(jk, 1), fonttype1, Brushes.Black, ac, yy - 12)
                                                                                                         End If

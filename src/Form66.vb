@@ -377,7 +377,6 @@ Public Class Form66
                                     ' fraction to the next within one call.
                                     If kai = 0 Then
                                         g.DrawString(sss.Substring(b, 1), fonttype1, Brushes.Black, xx + i + 5 + 15 * b, 23 + yy - 12)
-                                        g.DrawString(sss.Substring(b, 1), fonttype1, Brushes.Black, xx + i + 5 + 15 * b, 23 + yy - 12)
                                     Else
                                         g.DrawString(sss.Substring(b, 1), fonttype1, Brushes.Black, xx + i + 5 + 15 * b, 23 + yy - 8)
                                     End If
@@ -416,7 +415,7 @@ Public Class Form66
                             p1 = p1 + 10
                         Else
                             If str.Substring(b, 1) >= "a" And str.Substring(b, 1) <= "z" Then
-                                g.DrawString(str.Substring(b, 1), fonttype3, Brushes.Black, p1, yy - 12 - 5)
+                                g.DrawString(str.Substring(b, 1), fonttype3, Brushes.Black, p1, yy - 12 - 5 + 2)
                             Else
                                 g.DrawString(str.Substring(b, 1), fonttype1, Brushes.Black, p1, yy - 12)
                             End If

@@ -391,10 +391,9 @@ Public Class Form67
                             End If
 
                         Next
-                        ' The overline over a numerator root is drawn only when √ is not the first
-                        ' character. Its length is 15 px per character counted from the √ to the
-                        ' numerator end, less 7.
-                        If ys.IndexOf("√") > 0 Then
+                        ' The overline over a numerator root is drawn whenever the numerator holds a √. Its
+                        ' length is 15 px per character counted from the √ to the numerator end, less 7.
+                        If ys.IndexOf("√") >= 0 Then
                             Me.g.DrawLine(pen1b, Wk2 + syou, yy - 11, Wk2 + syou + (15 * x - 7), yy - 11)
                         End If
                         For yy2 = 0 To yss.Length - 1
@@ -415,7 +414,6 @@ Public Class Form67
                                 ' footnext stays set for the rest of this call, including later
                                 ' fractions, until a Ý marker clears it.
                                 If footnext = False Then
-                                    Me.g.DrawString(yss.Substring(yy2, 1), fonttype1, Brushes.Black, xx + ad + 5 + (15 * yy2), 23 + yy - 12)
                                     Me.g.DrawString(yss.Substring(yy2, 1), fonttype1, Brushes.Black, xx + ad + 5 + (15 * yy2), 23 + yy - 12)
                                 Else
                                     Me.g.DrawString(yss.Substring(yy2, 1), fonttype1, Brushes.Black, xx + ad + 5 + (15 * yy2), 23 + yy - 8)
