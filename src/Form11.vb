@@ -711,11 +711,11 @@ Public Class Form11
                                 End If
                             Next
                             If lastx = 6 Then
-                                overh = x + 5
-                                If overh > imax And imax > 0 Then
+                                xr = x + 5
+                                If xr > imax And imax > 0 Then
                                     g3.DrawLine(pen1b, frs, yy - 11, imax, yy - 11)
                                 Else
-                                    g3.DrawLine(pen1b, frs, yy - 11, overh, yy - 11)
+                                    g3.DrawLine(pen1b, frs, yy - 11, xr, yy - 11)
                                 End If
                             End If
                             shita = 23

@@ -321,11 +321,11 @@ Public Class Form31
                             ' end of the numerator. If a + or - followed the root, it stops at
                             ' imax instead. For example, √5+1 puts the bar over 5 alone.
                             If lastx = 6 Then
-                                overh = x + 5
-                                If overh > imax And imax > 0 Then
+                                xr = x + 5
+                                If xr > imax And imax > 0 Then
                                     g.DrawLine(pen1b, frs, yy - 11, imax, yy - 11)
                                 Else
-                                    g.DrawLine(pen1b, frs, yy - 11, overh, yy - 11)
+                                    g.DrawLine(pen1b, frs, yy - 11, xr, yy - 11)
                                 End If
                             End If
                             shita = 23
@@ -634,11 +634,11 @@ Public Class Form31
                                 End If
                             Next
                             If lastx = 6 Then
-                                overh = x + 5
-                                If overh > imax And imax > 0 Then
+                                xr = x + 5
+                                If xr > imax And imax > 0 Then
                                     g3.DrawLine(pen1b, frs, yy - 11, imax, yy - 11)
                                 Else
-                                    g3.DrawLine(pen1b, frs, yy - 11, overh, yy - 11)
+                                    g3.DrawLine(pen1b, frs, yy - 11, xr, yy - 11)
                                 End If
                             End If
                             shita = 23
