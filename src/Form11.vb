@@ -323,7 +323,7 @@ Public Class Form11
                                 End If
                             Next
                             If ss1.IndexOf("√") >= 0 Then
-                                g.DrawLine(pen1b, xr + xhihuku, yy - 11, xr + xhihuku + 15 * len1 - 7, yy - 11)
+                                g.DrawLine(pen1b, xr + xhihuku, yy - 11, If(imax > 0, imax + xhihuku, xr + xhihuku + 15 * len1 - 7), yy - 11)
                             End If
                             shita = 23
                             For ck As Integer = 0 To ss2.Length - 1
@@ -624,7 +624,7 @@ Public Class Form11
                             imax = 0
                             For j As Integer = 0 To ss1.Length - 1
                                 If ss1.Substring(j, 1) = "√" Then
-                                    g3.DrawString("√", fnt, Brushes.Black, x, yy - 12)
+                                    g3.DrawString("√", fnt, Brushes.Black, x + xhihuku, yy - 12)
                                     frs = x + 15 + 5
                                     x = x + 15 + 2
                                     lastx = 6
@@ -654,6 +654,9 @@ Public Class Form11
                                     End If
                                 End If
                             Next
+                            If ss1.IndexOf("√") >= 0 Then
+                                g3.DrawLine(pen1b, frs - 3 + xhihuku, yy - 11, If(imax > 0, imax + xhihuku, frs - 3 + xhihuku + 15 * (ss1.Length - ss1.IndexOf("√")) - 7), yy - 11)
+                            End If
                             shita = 23
                             For ck As Integer = 0 To ss2.Length - 1
                                 If ss2.Substring(ck, 1) >= "a" And ss2.Substring(ck, 1) <= "z" Then

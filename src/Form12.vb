@@ -270,8 +270,9 @@ Public Class Form12
                         Next
                         ' The overline is drawn whenever the numerator holds a root. x2 counts the
                         ' characters from the root to the end, at 15 px each.
+                        ' A + or - after the root ends it there instead.
                         If s1.IndexOf("√") >= 0 Then
-                            g.DrawLine(pen1b, x1 + ch, yy - 11, x1 + ch + 15 * x2 - 7, yy - 11)
+                            g.DrawLine(pen1b, x1 + ch, yy - 11, If(chcc1 > 0, chcc1 + ch, x1 + ch + 15 * x2 - 7), yy - 11)
                         End If
                         For s = 0 To s2.Length - 1
                             If s2.Substring(s, 1) >= "a" And s2.Substring(s, 1) <= "z" Then

@@ -414,8 +414,9 @@ Public Class Form13
                                                                                         ' a root sign. It starts just
                                                                                         ' right of the sign and spans 15 px per character
                                                                                         ' from the sign to the end, minus 7.
+                                                                                        ' A + or - after the root ends it there instead.
                                                                                         If stk.IndexOf("√") >= 0 Then
-                                                                                            g.DrawLine(pen1b, w + m, yy - 11, w + m + 15 * x - 7, yy - 11)
+                                                                                            g.DrawLine(pen1b, w + m, yy - 11, If(d > 0, d + m, w + m + 15 * x - 7), yy - 11)
                                                                                         End If
 
                                                                                         For j = 0 To sts.Length - 1
@@ -813,7 +814,7 @@ Public Class Form13
                                                                                     End If
                                                                                 Next
                                                                                 If stk.IndexOf("√") >= 0 Then
-                                                                                    g3.DrawLine(pen1b, w + m, yy - 11, w + m + 15 * x - 7, yy - 11)
+                                                                                    g3.DrawLine(pen1b, w + m, yy - 11, If(d > 0, d + m, w + m + 15 * x - 7), yy - 11)
                                                                                 End If
                                                                                 For j = 0 To sts.Length - 1
                                                                                     If sts.Substring(j, 1) >= "a" And sts.Substring(j, 1) <= "z" Then

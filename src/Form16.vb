@@ -331,7 +331,7 @@ Public Class Form16
                         End If
                     Next
                     If pc.IndexOf("√") >= 0 Then
-                        g.DrawLine(pen1b, KE1 + hiss, yy - 11, KE1 + hiss + 15 * KE2 - 7, yy - 11)
+                        g.DrawLine(pen1b, KE1 + hiss, yy - 11, If(go > 0, go + hiss, KE1 + hiss + 15 * KE2 - 7), yy - 11)
                     End If
                     Dim i1 As Integer
                     For i1 = 0 To pc1.Length - 1

@@ -353,7 +353,7 @@ Public Class Form17
                         End If
                     Next
                     If moji1.IndexOf("√") >= 0 Then
-                        g.DrawLine(pen1b, min5 + msum1, yy - 11, min5 + msum1 + 15 * min6 - 7, yy - 11)
+                        g.DrawLine(pen1b, min5 + msum1, yy - 11, If(msum7 > 0, msum7 + msum1, min5 + msum1 + 15 * min6 - 7), yy - 11)
                     End If
                     '
                     '下の行が長い場合
@@ -678,7 +678,7 @@ Public Class Form17
                         End If
                     Next
                     If moji1.IndexOf("√") >= 0 Then
-                        g3.DrawLine(pen1b, min5 + msum1, yy - 11, min5 + msum1 + 15 * min6 - 7, yy - 11)
+                        g3.DrawLine(pen1b, min5 + msum1, yy - 11, If(min7 > 0, min7 + msum1, min5 + msum1 + 15 * min6 - 7), yy - 11)
                     End If
                     '
                     '下の行が長い場合

@@ -641,6 +641,9 @@ Public Class Form22
                                 If s1.Substring(s, 1) = "+" Or s1.Substring(s, 1) = "-" Then chcc1 = ch2 + 5 - 14
                             End If
                         Next
+                        If s1.IndexOf("√") >= 0 Then
+                            g3.DrawLine(pen1b, ch1 - 3 + ch, yy - 11, If(chcc1 > 0, chcc1 + ch, ch1 - 3 + ch + 15 * (s1.Length - s1.IndexOf("√")) - 7), yy - 11)
+                        End If
                         For s = 0 To s2.Length - 1
                             If s2.Substring(s, 1) >= "a" And s2.Substring(s, 1) <= "z" Then
                                 g3.DrawString(s2.Substring(s, 1), fonttype3, Brushes.Black, xx + k + 5 + 15 * s, 23 + yy - 12 - 5 + 2)

@@ -564,7 +564,7 @@ Public Class Form23
 
                         ' This overline is drawn whenever the numerator holds a √.
                         If htti.IndexOf("√") >= 0 Then
-                            g.DrawLine(pen1b, xpos + xs, yy - 11, xpos + xs + 15 * rootlng - 7, yy - 11)
+                            g.DrawLine(pen1b, xpos + xs, yy - 11, If(posposx > 0, posposx + xs, xpos + xs + 15 * rootlng - 7), yy - 11)
                         End If
 
                         ' The denominator row is drawn 23 px below the numerator row, and the bar
@@ -859,7 +859,7 @@ Public Class Form23
                         plusy = 0
                         For j = 0 To htti.Length - 1
                             If htti.Substring(j, 1) = "√" Then
-                                g3.DrawString("√", fonttype1, Brushes.Black, posx, yy - 12)
+                                g3.DrawString("√", fonttype1, Brushes.Black, posx + xs, yy - 12)
                                 hasamidlng = posx + 15 + 5
                                 posx = posx + 15 + 2
                                 fontpos = 6
@@ -885,6 +885,9 @@ Public Class Form23
                                 End If
                             End If
                         Next
+                        If htti.IndexOf("√") >= 0 Then
+                            g3.DrawLine(pen1b, hasamidlng - 3 + xs, yy - 11, If(posposx > 0, posposx + xs, hasamidlng - 3 + xs + 15 * (htti.Length - htti.IndexOf("√")) - 7), yy - 11)
+                        End If
                         For j = 0 To hj.ToString.Length - 1
                             If hj.Substring(j, 1) >= "a" And hj.Substring(j, 1) <= "z" Then
                                 g3.DrawString(hj.Substring(j, 1), fonttype3, Brushes.Black, xx + mlng + 5 + 15 * j, 23 + yy - 12 - 5 + 2)

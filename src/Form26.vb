@@ -422,7 +422,7 @@ Public Class Form26
                         End If
                     Next
                     If s1.IndexOf("√") >= 0 Then
-                        g.DrawLine(pen1b, hh5 + hh, yy - 11, hh5 + hh + 15 * hh6 - 7, yy - 11) '線を引く
+                        g.DrawLine(pen1b, hh5 + hh, yy - 11, If(hh4 > 0, hh4 + hh, hh5 + hh + 15 * hh6 - 7), yy - 11) '線を引く
                     End If
                     For jj = 0 To s2.Length - 1
                         If s2.Substring(jj, 1) >= "a" And s2.Substring(jj, 1) <= "z" Then
@@ -742,7 +742,7 @@ Public Class Form26
                     hh4 = 0
                     For ii = 0 To s1.Length - 1
                         If s1.Substring(ii, 1) = "√" Then
-                            g3.DrawString("√", fonttype1, Brushes.Black, xx2, yy - 12)
+                            g3.DrawString("√", fonttype1, Brushes.Black, xx2 + hh, yy - 12)
                             flag2 = xx2 + 15 + 5
                             xx2 = xx2 + 15 + 2
                             flag1 = 6
@@ -769,6 +769,9 @@ Public Class Form26
                             End If
                         End If
                     Next
+                    If s1.IndexOf("√") >= 0 Then
+                        g3.DrawLine(pen1b, flag2 - 3 + hh, yy - 11, If(hh4 > 0, hh4 + hh, flag2 - 3 + hh + 15 * (s1.Length - s1.IndexOf("√")) - 7), yy - 11)
+                    End If
                     For jj = 0 To s2.Length - 1
                         If s2.Substring(jj, 1) >= "a" And s2.Substring(jj, 1) <= "z" Then
                             g3.DrawString(s2.Substring(jj, 1), fonttype3, Brushes.Black, xx + xx1 + 5 + 15 * jj, 23 + yy - 12 - 5 + 2)

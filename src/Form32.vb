@@ -395,7 +395,8 @@ Public Class Form32
                             ' The overbar starts at ww, just after the root sign. It runs 15 px
                             ' per character from the root to the end of mm, less 7. Example: mm =
                             ' "1√3" gives n4 = 2 and a 23 px bar.
-                            g.DrawLine(pen1b, ww + n1, yy - 11, ww + n1 + 15 * n4 - 7, yy - 11)
+                            ' A + or - after the root ends it there instead.
+                            g.DrawLine(pen1b, ww + n1, yy - 11, If(jj > 0, jj + n1, ww + n1 + 15 * n4 - 7), yy - 11)
                         End If
                         For i1 As Integer = 0 To kk.Length - 1
                             If kk.Substring(i1, 1) >= "a" And kk.Substring(i1, 1) <= "z" Then
@@ -720,7 +721,7 @@ Public Class Form32
                         jj = 0
                         For i1 As Integer = 0 To mm.Length - 1
                             If mm.Substring(i1, 1) = "√" Then
-                                g3.DrawString("√", fonttype1, Brushes.Black, ii, yy - 12)
+                                g3.DrawString("√", fonttype1, Brushes.Black, ii + n1, yy - 12)
                                 n3 = ii + 15 + 5
                                 ii = ii + 15 + 2
                                 n2 = 6
@@ -745,6 +746,9 @@ Public Class Form32
                                 End If
                             End If
                         Next
+                        If mm.IndexOf("√") >= 0 Then
+                            g3.DrawLine(pen1b, n3 - 3 + n1, yy - 11, If(jj > 0, jj + n1, n3 - 3 + n1 + 15 * (mm.Length - mm.IndexOf("√")) - 7), yy - 11)
+                        End If
 
                         For i1 As Integer = 0 To kk.Length - 1
                             If kk.Substring(i1, 1) >= "a" And kk.Substring(i1, 1) <= "z" Then

@@ -418,7 +418,7 @@ Public Class Form33
                                                                                             End If
                                                                                         Next
                                                                                         If ok1.IndexOf("√") >= 0 Then
-                                                                                            g.DrawLine(pen1b, ok13 + del, yy - 11, ok13 + del + 15 * ok15 - 7, yy - 11)
+                                                                                            g.DrawLine(pen1b, ok13 + del, yy - 11, If(ok7 > 0, ok7 + del, ok13 + del + 15 * ok15 - 7), yy - 11)
                                                                                         End If
                                                                                         ' Denominator characters advance a fixed 15 px each
                                                                                         ' from the bar's left end, whatever the glyph.
@@ -803,6 +803,9 @@ Public Class Form33
                                                                                         End If
                                                                                     End If
                                                                                 Next
+                                                                                If ok1.IndexOf("√") >= 0 Then
+                                                                                    g3.DrawLine(pen1b, ok6 - 3 + del, yy - 11, If(ok7 > 0, ok7 + del, ok6 - 3 + del + 15 * (ok1.Length - ok1.IndexOf("√")) - 7), yy - 11)
+                                                                                End If
                                                                                 For loop2 = 0 To ok2.Length - 1
                                                                                     If ok2.Substring(loop2, 1) >= "a" And ok2.Substring(loop2, 1) <= "z" Then
                                                                                         g3.DrawString(ok2.Substring(loop2, 1), fonttype3, Brushes.Black, xx + yil + 5 + 15 * loop2, 23 + yy - 12 - 5 + 2)

@@ -419,7 +419,7 @@ Public Class Form36
                                                                                             Next
 
                                                                                             If mozi1.IndexOf("√") >= 0 Then
-                                                                                                g.DrawLine(pen1b, su1 + DD, yy - 11, su1 + DD + 15 * kakometsuki - 7, yy - 11)
+                                                                                                g.DrawLine(pen1b, su1 + DD, yy - 11, If(mozi5 > 0, mozi5 + DD, su1 + DD + 15 * kakometsuki - 7), yy - 11)
                                                                                             End If
 
 
@@ -820,6 +820,9 @@ Public Class Form36
                                                                                             End If
                                                                                         End If
                                                                                     Next
+                                                                                    If mozi1.IndexOf("√") >= 0 Then
+                                                                                        g3.DrawLine(pen1b, mozi4kari - 3 + DD, yy - 11, If(mozi5 > 0, mozi5 + DD, mozi4kari - 3 + DD + 15 * (mozi1.Length - mozi1.IndexOf("√")) - 7), yy - 11)
+                                                                                    End If
 
                                                                                     For m As Integer = 0 To mozi2.Length - 1
                                                                                         If mozi2.Substring(m, 1) >= "a" And mozi2.Substring(m, 1) <= "z" Then

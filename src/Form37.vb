@@ -399,7 +399,7 @@ Public Class Form37
                         Next
                         '（分母）前分
                         If string1.IndexOf("√") >= 0 Then
-                            g.DrawLine(pen1b, xx1 + len4, yy - 11, xx1 + len4 + 15 * len9 - 7, yy - 11)
+                            g.DrawLine(pen1b, xx1 + len4, yy - 11, If(sai > 0, sai + len4, xx1 + len4 + 15 * len9 - 7), yy - 11)
                         End If
                         For j = 0 To string2.Length - 1
                             If string2.Substring(j, 1) >= "a" And string2.Substring(j, 1) <= "z" Then
@@ -779,7 +779,7 @@ Public Class Form37
                             End If
                         Next
                         If string1.IndexOf("√") >= 0 Then
-                            g3.DrawLine(pen1b, lx1 - 3 + len4, yy - 11, lx1 - 3 + len4 + 15 * len9 - 7, yy - 11)
+                            g3.DrawLine(pen1b, lx1 - 3 + len4, yy - 11, If(sai > 0, sai + len4, lx1 - 3 + len4 + 15 * len9 - 7), yy - 11)
                         End If
                         '（分母）前分
                         For j = 0 To string2.Length - 1

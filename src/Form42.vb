@@ -376,7 +376,7 @@ Public Class Form42
                         End If
                     Next
                     If st1.IndexOf("√") >= 0 Then
-                        g.DrawLine(pen1b, hhz + hhz1, yy - 11, hhz + hhz1 + 15 * ff - 7, yy - 11)
+                        g.DrawLine(pen1b, hhz + hhz1, yy - 11, If(hh8 > 0, hh8 + hhz1, hhz + hhz1 + 15 * ff - 7), yy - 11)
                     End If
                     For f As Integer = 0 To st2.Length - 1
                         If st2.Substring(f, 1) >= "a" And st2.Substring(f, 1) <= "z" Then
@@ -682,7 +682,7 @@ Public Class Form42
                     hh8 = 0
                     For f As Integer = 0 To st1.Length - 1
                         If st1.Substring(f, 1) = "√" Then
-                            g3.DrawString("√", fonttype1, Brushes.Black, hh, yy - 12)
+                            g3.DrawString("√", fonttype1, Brushes.Black, hh + hhz1, yy - 12)
                             hh3 = hh + 15 + 5
                             hh = hh + 15 + 2
                             hh2 = 6
@@ -710,6 +710,9 @@ Public Class Form42
                             End If
                         End If
                     Next
+                    If st1.IndexOf("√") >= 0 Then
+                        g3.DrawLine(pen1b, hh3 - 3 + hhz1, yy - 11, If(hh8 > 0, hh8 + hhz1, hh3 - 3 + hhz1 + 15 * (st1.Length - st1.IndexOf("√")) - 7), yy - 11)
+                    End If
                     For f As Integer = 0 To st2.Length - 1
                         If st2.Substring(f, 1) >= "a" And st2.Substring(f, 1) <= "z" Then
                             g3.DrawString(st2.Substring(f, 1), fonttype3, Brushes.Black, xx + tt + 5 + 15 * f, 23 + yy - 12 - 5 + 2)

@@ -442,7 +442,7 @@ Public Class Form43
                                                                                             End If
                                                                                         Next
                                                                                         If jou.IndexOf("√") >= 0 Then
-                                                                                            g.DrawLine(pen1b, gt762 + sa5a, yy - 11, gt762 + sa5a + 15 * gt763 - 7, yy - 11)
+                                                                                            g.DrawLine(pen1b, gt762 + sa5a, yy - 11, If(gt13 > 0, gt13 + sa5a, gt762 + sa5a + 15 * gt763 - 7), yy - 11)
                                                                                         End If
 
                                                                                         ' The denominator row sits 23 px below the numerator
@@ -804,7 +804,7 @@ Public Class Form43
                                                                                 Dim gt10 As Integer = xx + hh1 + 5, gt11 As Integer = 0, gt12 As Integer = 0, gt13 As Integer = 0, gt5a1 As Integer = 0, gt5a2 As Integer = 0
                                                                                 For ka As Integer = 0 To jou.Length - 1
                                                                                     If jou.Substring(ka, 1) = "√" Then
-                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, gt10, yy - 12)
+                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, gt10 + sa5a, yy - 12)
                                                                                         gt11 = gt10 + 15 + 5
                                                                                         gt10 += 15 + 2
                                                                                         gt12 = 6
@@ -835,6 +835,9 @@ Public Class Form43
 
                                                                                     End If
                                                                                 Next
+                                                                                If jou.IndexOf("√") >= 0 Then
+                                                                                    g3.DrawLine(pen1b, gt11 - 3 + sa5a, yy - 11, If(gt13 > 0, gt13 + sa5a, gt11 - 3 + sa5a + 15 * (jou.Length - jou.IndexOf("√")) - 7), yy - 11)
+                                                                                End If
                                                                                 For ka2 As Integer = 0 To ge.Length - 1
 
                                                                                     If ge.Substring(ka2, 1) >= "a" And ge.Substring(ka2, 1) <= "z" Then

@@ -350,7 +350,7 @@ Public Class Form46
                             End If
                         Next
                         If lq.IndexOf("√") >= 0 Then
-                            g.DrawLine(pen1b, w1 + len2, yy - 11, w1 + len2 + 15 * len11 - 7, yy - 11)
+                            g.DrawLine(pen1b, w1 + len2, yy - 11, If(sp4 > 0, sp4 + len2, w1 + len2 + 15 * len11 - 7), yy - 11)
                         End If
                         For j = 0 To lr.Length - 1
                             If lr.Substring(j, 1) >= "a" And lr.Substring(j, 1) <= "z" Then
@@ -645,7 +645,7 @@ Public Class Form46
                         sp = 0
                         For j = 0 To lq.Length - 1
                             If lq.Substring(j, 1) = "√" Then
-                                g3.DrawString("√", fonttype1, Brushes.Black, wk1, yy - 12)
+                                g3.DrawString("√", fonttype1, Brushes.Black, wk1 + len2, yy - 12)
                                 sp2 = wk1 + 15 + 5
                                 wk1 = wk1 + 15 + 2
                                 sp1 = 6
@@ -671,6 +671,9 @@ Public Class Form46
                                 End If
                             End If
                         Next
+                        If lq.IndexOf("√") >= 0 Then
+                            g3.DrawLine(pen1b, sp2 - 3 + len2, yy - 11, If(sp4 > 0, sp4 + len2, sp2 - 3 + len2 + 15 * (lq.Length - lq.IndexOf("√")) - 7), yy - 11)
+                        End If
                         For j = 0 To lr.Length - 1
                             If lr.Substring(j, 1) >= "a" And lr.Substring(j, 1) <= "z" Then
                                 g3.DrawString(lr.Substring(j, 1), fonttype3, Brushes.Black, xx + len1 + 5 + 15 * j, 23 + yy - 12 - 5 + 2)

@@ -408,7 +408,7 @@ Public Class Form47
 
 
             If gew1.IndexOf("√") >= 0 Then
-              g.DrawLine(pen1b, gewz10 + gewz, yy - 11, gewz10 + gewz + 15 * gai - 7, yy - 11)
+              g.DrawLine(pen1b, gewz10 + gewz, yy - 11, If(kas > 0, kas + gewz, gewz10 + gewz + 15 * gai - 7), yy - 11)
             End If
 
 
@@ -817,6 +817,9 @@ Public Class Form47
               End If
 
             Next
+            If gew1.IndexOf("√") >= 0 Then
+            g3.DrawLine(pen1b, ue - 3 + gewz, yy - 11, If(kas > 0, kas + gewz, ue - 3 + gewz + 15 * (gew1.Length - gew1.IndexOf("√")) - 7), yy - 11)
+            End If
 
 
             For gewz2 = 0 To gew2.Length - 1

@@ -374,7 +374,7 @@ Public Class Form52
                         End If
                     Next
                     If num.IndexOf("√") >= 0 Then
-                        g.DrawLine(pen1b, ss2 + tate, yy - 11, ss2 + tate + 15 * n1 - 7, yy - 11)
+                        g.DrawLine(pen1b, ss2 + tate, yy - 11, If(title2 > 0, title2 + tate, ss2 + tate + 15 * n1 - 7), yy - 11)
                     End If
 
                     For t = 0 To num2.Length - 1
@@ -702,7 +702,7 @@ Public Class Form52
                         End If
                     Next
                     If num.IndexOf("√") >= 0 Then
-                        g3.DrawLine(pen1b, ss2 + tate, yy - 11, ss2 + tate + 15 * n1 - 7, yy - 11)
+                        g3.DrawLine(pen1b, ss2 + tate, yy - 11, If(title2 > 0, title2 + tate, ss2 + tate + 15 * n1 - 7), yy - 11)
                     End If
 
                     For t = 0 To num2.Length - 1

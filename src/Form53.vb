@@ -399,7 +399,7 @@ Public Class Form53
                                 End If
                             Next
                             If stpq.IndexOf("√") >= 0 Then
-                                g.DrawLine(pen1b, x + ha, yy - 11, x + ha + (15 * sp) - 7, yy - 11) '同じ文字列の線分
+                                g.DrawLine(pen1b, x + ha, yy - 11, If(yp1 > 0, yp1 + ha, x + ha + (15 * sp) - 7), yy - 11) '同じ文字列の線分
                             End If
                             For yp = 0 To stpp1.Length - 1
                                 If stpp1.Substring(yp, 1) >= "a" And stpp1.Substring(yp, 1) <= "z" Then
@@ -730,6 +730,9 @@ Public Class Form53
                                     End If
                                 End If
                             Next
+                            If stpq.IndexOf("√") >= 0 Then
+                                g3.DrawLine(pen1b, yasu - 3 + ha, yy - 11, If(yp1 > 0, yp1 + ha, yasu - 3 + ha + 15 * (stpq.Length - stpq.IndexOf("√")) - 7), yy - 11)
+                            End If
                             For yp = 0 To stpp1.Length - 1
                                 If stpp1.Substring(yp, 1) >= "a" And stpp1.Substring(yp, 1) <= "z" Then
                                     g3.DrawString(stpp1.Substring(yp, 1), fonttype3, Brushes.Black, xx + i + 5 + (15 * yp), 23 + yy - 12 - 5 + 2) ' 題を記入

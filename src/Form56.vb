@@ -346,7 +346,7 @@ Public Class Form56
                             End If
                         Next
                         If spst2.IndexOf("√") >= 0 Then
-                            g.DrawLine(pen1b, stl + i4, yy - 11, stl + i4 + 15 * i5 - 7, yy - 11)
+                            g.DrawLine(pen1b, stl + i4, yy - 11, If(lef4 > 0, lef4 + i4, stl + i4 + 15 * i5 - 7), yy - 11)
                         End If
                         For r As Integer = 0 To spst3.Length - 1
                             If spst3.Substring(r, 1) >= "a" And spst3.Substring(r, 1) <= "z" Then
@@ -654,6 +654,9 @@ Public Class Form56
                                 End If
                             End If
                         Next
+                        If spst2.IndexOf("√") >= 0 Then
+                            g3.DrawLine(pen1b, s4 - 3 + i4, yy - 11, If(lef4 > 0, lef4 + i4, s4 - 3 + i4 + 15 * (spst2.Length - spst2.IndexOf("√")) - 7), yy - 11)
+                        End If
                         For r As Integer = 0 To spst3.Length - 1
                             If spst3.Substring(r, 1) >= "a" And spst3.Substring(r, 1) <= "z" Then
                                 g3.DrawString(spst3.Substring(r, 1), fonttype3, Brushes.Black, xx + s1 + 5 + 15 * r, 23 + yy - 12 - 5 + 2)

@@ -373,7 +373,7 @@ Public Class Form57
                             End If
                         Next l
                         If s22.IndexOf("√") >= 0 Then
-                            g.DrawLine(pen1b, s24 + sx, yy - 11, s24 + sx + 15 * l1 - 7, yy - 11)
+                            g.DrawLine(pen1b, s24 + sx, yy - 11, If(ma1 > 0, ma1 + sx, s24 + sx + 15 * l1 - 7), yy - 11)
                         End If
 
                         For l = 0 To s23.Length - 1
@@ -690,7 +690,7 @@ Public Class Form57
                         ma1 = 0
                         For l = 0 To s22.Length - 1
                             If s22.Substring(l, 1) = "√" Then
-                                g3.DrawString("√", fonttype1, Brushes.Black, sy, yy - 12)
+                                g3.DrawString("√", fonttype1, Brushes.Black, sy + sx, yy - 12)
                                 wa = sy + 15 + 5
                                 sy = sy + 14 + 3
                                 not1 = 6
@@ -715,6 +715,9 @@ Public Class Form57
                                 End If
                             End If
                         Next l
+                        If s22.IndexOf("√") >= 0 Then
+                            g3.DrawLine(pen1b, wa - 3 + sx, yy - 11, If(ma1 > 0, ma1 + sx, wa - 3 + sx + 15 * (s22.Length - s22.IndexOf("√")) - 7), yy - 11)
+                        End If
 
                         For l = 0 To s23.Length - 1
                             If s23.Substring(l, 1) >= "a" And s23.Substring(l, 1) <= "z" Then

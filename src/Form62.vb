@@ -413,8 +413,9 @@ Public Class Form62
                     Next
                     ' In this branch the overline is drawn whenever the numerator holds a √. It spans
                     ' 15 px per character from the √ onward, less 7.
+                    ' A + or - after the root ends it there instead.
                     If zz1.IndexOf("√") >= 0 Then
-                        g.DrawLine(pen1b, CSng(lnn2 + offset), CSng(yy - 11), CSng(lnn2 + offset + 15 * zz3 - 7), CSng(yy - 11))
+                        g.DrawLine(pen1b, CSng(lnn2 + offset), CSng(yy - 11), CSng(If(okuri3 > 0, okuri3 + offset, lnn2 + offset + 15 * zz3 - 7)), CSng(yy - 11))
                     End If
                     For i1 = 0 To zz2.Length - 1
                         If zz2.Substring(i1, 1) >= "a" And zz2.Substring(i1, 1) <= "z" Then
@@ -721,7 +722,7 @@ Public Class Form62
                     okuri = 0
                     For i1 = 0 To zz1.Length - 1
                         If zz1.Substring(i1, 1) = "√" Then
-                            g3.DrawString("√", fonttype1, Brushes.Black, CSng(lnn), CSng(yy - 12))
+                            g3.DrawString("√", fonttype1, Brushes.Black, CSng(lnn + offset), CSng(yy - 12))
                             okuri2 = lnn + 15 + 5 '左から始まる線の長さ
                             lnn = lnn + 15 + 2 '戻り始点
                             okuri = 6 '戻り長さ
@@ -747,6 +748,9 @@ Public Class Form62
                             End If
                         End If
                     Next
+                    If zz1.IndexOf("√") >= 0 Then
+                        g3.DrawLine(pen1b, CSng(okuri2 - 3 + offset), CSng(yy - 11), CSng(If(okuri3 > 0, okuri3 + offset, okuri2 - 3 + offset + 15 * (zz1.Length - zz1.IndexOf("√")) - 7)), CSng(yy - 11))
+                    End If
                     For i1 = 0 To zz2.Length - 1
                         If zz2.Substring(i1, 1) >= "a" And zz2.Substring(i1, 1) <= "z" Then
                             g3.DrawString(zz2.Substring(i1, 1), fonttype3, Brushes.Black, CSng(xx + zengw + 5 + 15 * i1), CSng(23 + yy - 12 - 5 + 2))

@@ -459,7 +459,8 @@ Public Class Form63
                                                                                             ' The overbar is 15 px per character from the √
                                                                                             ' onward, minus 7. With a="2√3", counto is 2 and the
                                                                                             ' bar is 23 px long.
-                                                                                            g.DrawLine(pen1b, counth + oh, yy - 11, counth + oh + (15 * counto) - 7, yy - 11)
+                                                                                            ' A + or - after the root ends it there instead.
+                                                                                            g.DrawLine(pen1b, counth + oh, yy - 11, If(fc > 0, fc + oh, counth + oh + (15 * counto) - 7), yy - 11)
                                                                                         End If
                                                                                         For kc = 0 To b.Length - 1
                                                                                             '   線      ルート     数式        ｘ2
@@ -838,6 +839,9 @@ Public Class Form63
                                                                                         End If
                                                                                     End If
                                                                                 Next
+                                                                                If a.IndexOf("√") >= 0 Then
+                                                                                    g3.DrawLine(pen1b, cc - 3 + oh, yy - 11, If(fc > 0, fc + oh, cc - 3 + oh + 15 * (a.Length - a.IndexOf("√")) - 7), yy - 11)
+                                                                                End If
 
                                                                                 For kc = 0 To b.Length - 1
                                                                                     '   線      ルート     数式        ｘ2

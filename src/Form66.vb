@@ -351,8 +351,9 @@ Public Class Form66
                     ' In this branch the overline is drawn whenever the numerator holds a root.
                     ' Its length comes from the number of characters from the
                     ' root to the end.
+                    ' A + or - after the root ends it there instead.
                     If str.IndexOf("√") >= 0 Then
-                        g.DrawLine(pen1b, p7 + w1, yy - 11, p7 + w1 + 15 * n1 - 7, yy - 11)
+                        g.DrawLine(pen1b, p7 + w1, yy - 11, If(p6 > 0, p6 + w1, p7 + w1 + 15 * n1 - 7), yy - 11)
                     End If
                     For b = 0 To sss.Length - 1
                         If sss.Substring(b, 1) >= "a" And sss.Substring(b, 1) <= "z" Then
@@ -698,6 +699,9 @@ Public Class Form66
                             End If
                         End If
                     Next
+                    If str.IndexOf("√") >= 0 Then
+                        g3.DrawLine(pen1b, p3 - 3 + w1, yy - 11, If(p6 > 0, p6 + w1, p3 - 3 + w1 + 15 * (str.Length - str.IndexOf("√")) - 7), yy - 11)
+                    End If
                     For b = 0 To sss.Length - 1
                         If sss.Substring(b, 1) >= "a" And sss.Substring(b, 1) <= "z" Then
                             g3.DrawString(sss.Substring(b, 1), fonttype3, Brushes.Black, xx + i + 5 + 15 * b, 23 + yy - 12 - 5 + 2)

@@ -393,8 +393,9 @@ Public Class Form67
                         Next
                         ' The overline over a numerator root is drawn whenever the numerator holds a √. Its
                         ' length is 15 px per character counted from the √ to the numerator end, less 7.
+                        ' A + or - after the root ends it there instead.
                         If ys.IndexOf("√") >= 0 Then
-                            Me.g.DrawLine(pen1b, Wk2 + syou, yy - 11, Wk2 + syou + (15 * x - 7), yy - 11)
+                            Me.g.DrawLine(pen1b, Wk2 + syou, yy - 11, If(Sp2 > 0, Sp2 + syou, Wk2 + syou + (15 * x - 7)), yy - 11)
                         End If
                         For yy2 = 0 To yss.Length - 1
 
@@ -738,6 +739,9 @@ Public Class Form67
                             End If
 
                         Next
+                        If ys.IndexOf("√") >= 0 Then
+                            Me.g3.DrawLine(pen1b, Wkx - 3 + syou, yy - 11, If(Sp2 > 0, Sp2 + syou, Wkx - 3 + syou + 15 * (ys.Length - ys.IndexOf("√")) - 7), yy - 11)
+                        End If
 
                         For yy2 = 0 To yss.Length - 1
 
