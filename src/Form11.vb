@@ -1661,7 +1661,7 @@ Public Class Form11
                 dd = monst(3)
                 hh = mkota(3)
                 '同じ問題がでたか？
-                For l As Integer = 21 To q - 1
+                For l As Integer = 21 To x - 1
                     If dd = mondai(l) Then
                         f = True  '同じ問題だった=true
                     End If
@@ -1684,7 +1684,7 @@ Public Class Form11
                 dd = monst(4)
                 hh = mkota(4)
                 '同じ問題がでたか？
-                For l As Integer = 31 To q - 1
+                For l As Integer = 31 To x - 1
                     If dd = mondai(l) Then
                         f = True  '同じ問題だった=true
                     End If
