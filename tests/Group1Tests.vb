@@ -36,12 +36,21 @@ Public Class Group1Tests
         End Select
     End Sub
 
+    ''' <summary>Checks that no text of the sub-questions cols repeats within the set.</summary>
+    Private Shared Sub NoRepeats(f As Object, ParamArray cols() As Integer)
+        For Each c In cols
+            Equal(6, Enumerable.Range(10 * c + 1, 6).Select(Function(i) CStr(f.mondai(i))).Distinct().Count(), "six different (" & c & ")")
+        Next
+    End Sub
+
     Public Sub Problem1()
         MakeSet(Forms.Form11, 1, AddressOf Agrees)
+        NoRepeats(Forms.Form11, 1, 2, 3)
     End Sub
 
     Public Sub Problem2()
         MakeSet(Forms.Form11, 2, AddressOf Agrees)
+        NoRepeats(Forms.Form11, 2, 3)
     End Sub
 
     Public Sub Problem3()
