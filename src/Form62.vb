@@ -228,7 +228,7 @@ Public Class Form62
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ý" Then 'ルビ終了指定文字
                 rui = False
             ElseIf Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, x1) < "{" Then
-                g.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, CSng(xx + zengw), CSng(yy - 6 + 2))
+                g.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, xx + zengw, yy - 6 + 2)
                 ' m and w advance 22 px and other letters 15 px, each counting one unit.
                 If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
                     zengw = zengw + 22
@@ -237,12 +237,12 @@ Public Class Form62
                 End If
                 zengw2 = zengw2 + 1 'アルファベット
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "~" Then
-                g.DrawString("3", fonttype2, Brushes.Black, CSng(xx + zengw + 3), CSng(yy))
+                g.DrawString("3", fonttype2, Brushes.Black, xx + zengw + 3, yy)
                 zengw = zengw + 12 '全角 
                 zengw2 = zengw2 + 1 '全角 
 
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "¡" Then
-                g.DrawString("4", fonttype2, Brushes.Black, CSng(xx + zengw + 3), CSng(yy))
+                g.DrawString("4", fonttype2, Brushes.Black, xx + zengw + 3, yy)
                 zengw = zengw + 12 '全角 
                 zengw2 = zengw2 + 1 '全角 
 
@@ -288,11 +288,11 @@ Public Class Form62
                     kk = kk & " "
                 Next k1
                 st = st.Remove(0, zz) & kk
-                g.DrawString("√", fonttype1, Brushes.Black, CSng(xx + zengw + 3), CSng(yy))
-                g.DrawString(zz1, fonttype1, Brushes.Black, CSng(xx + zengw + 3 + 19), CSng(yy))
+                g.DrawString("√", fonttype1, Brushes.Black, xx + zengw + 3, yy)
+                g.DrawString(zz1, fonttype1, Brushes.Black, xx + zengw + 3 + 19, yy)
                 zengw = zengw + zz1.Length * 16 + 24
                 zengw2 = zengw2 + zz1.Length + 1
-                g.DrawLine(pen1b, CSng(xx + zengw - zz1.Length * 16), CSng(yy + 1), CSng(xx + zengw), CSng(yy + 1))
+                g.DrawLine(pen1b, xx + zengw - zz1.Length * 16, yy + 1, xx + zengw, yy + 1)
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "@" Then
                 ' Same token handling as the root case, but the text between the @ markers is
                 ' drawn plainly at 16 px per character.
@@ -304,7 +304,7 @@ Public Class Form62
                     kk = kk & " "
                 Next k1
                 st = st.Remove(0, zz) & kk
-                g.DrawString(zz1, fonttype1, Brushes.Black, CSng(xx + zengw + 3), CSng(yy))
+                g.DrawString(zz1, fonttype1, Brushes.Black, xx + zengw + 3, yy)
                 zengw = zengw + zz1.Length * 16
                 zengw2 = zengw2 + zz1.Length
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "¢" Then '⌒
@@ -318,28 +318,28 @@ Public Class Form62
                     kk = kk & " "
                 Next k1
                 st = st.Remove(0, zz) & kk
-                g.DrawString(zz1, fonttype1, Brushes.Black, CSng(xx + zengw + 3), CSng(yy))
+                g.DrawString(zz1, fonttype1, Brushes.Black, xx + zengw + 3, yy)
                 zengw = zengw + zz1.Length * 16
                 zengw2 = zengw2 + zz1.Length
                 g.DrawArc(pen1b, xx + zengw - zz1.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then '複合数
                 ' Draws + above - as a single 17 px sign.
-                g.DrawString("+", fonttype1, Brushes.Black, CSng(xx + zengw + 3), CSng(yy - 2))
-                g.DrawString("-", fonttype1, Brushes.Black, CSng(xx + zengw + 3), CSng(yy + 8))
+                g.DrawString("+", fonttype1, Brushes.Black, xx + zengw + 3, yy - 2)
+                g.DrawString("-", fonttype1, Brushes.Black, xx + zengw + 3, yy + 8)
                 zengw = zengw + 17 '全角
                 zengw2 = zengw2 + 1
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "^" Then 'べき乗
-                g.DrawString("2", fonttype2, Brushes.Black, CSng(xx + zengw + 3), CSng(yy))
+                g.DrawString("2", fonttype2, Brushes.Black, xx + zengw + 3, yy)
                 zengw = zengw + 12 '全角 
                 zengw2 = zengw2 + 1 '全角 
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ò" Then 'べき乗
                 ' Ò and Ó draw 2 and 3 raised 12 px. ^, ~ and ¡ draw 2, 3 and 4 on the text line
                 ' in the smaller fonttype2.
-                g.DrawString("2", fonttype2, Brushes.Black, CSng(xx + zengw + 3), CSng(yy - 12))
+                g.DrawString("2", fonttype2, Brushes.Black, xx + zengw + 3, yy - 12)
                 zengw = zengw + 12 '全角 
                 zengw2 = zengw2 + 1 '全角 
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ó" Then 'べき乗
-                g.DrawString("3", fonttype2, Brushes.Black, CSng(xx + zengw + 3), CSng(yy - 12))
+                g.DrawString("3", fonttype2, Brushes.Black, xx + zengw + 3, yy - 12)
                 zengw = zengw + 12 '全角 
                 zengw2 = zengw2 + 1 '全角 
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "#" Then
@@ -358,11 +358,11 @@ Public Class Form62
                 '文字によりバーを移動
 
                 If zz1 = "0" Then
-                    g.DrawString("0", fonttype1, Brushes.Black, CSng(xx + zengw), CSng(yy))
+                    g.DrawString("0", fonttype1, Brushes.Black, xx + zengw, yy)
                     zengw = zengw + 15 '全角
                     zengw2 = zengw2 + 1
                 ElseIf zz2 = "1" Then
-                    g.DrawString(zz1, fonttype1, Brushes.Black, CSng(xx + zengw), CSng(yy))
+                    g.DrawString(zz1, fonttype1, Brushes.Black, xx + zengw, yy)
                     zengw = zengw + zz1.Length * 15 '全角
                     zengw2 = zengw2 + zz1.ToString.Length
                 ElseIf zz1.ToString.Length < zz2.ToString.Length Then '分子の桁数が少ない場合
@@ -377,7 +377,7 @@ Public Class Form62
                     okuri = 0
                     For i1 = 0 To zz1.Length - 1
                         If zz1.Substring(i1, 1) = "√" Then
-                            g.DrawString("√", fonttype1, Brushes.Black, CSng(lnn + offset), CSng(yy - 12))
+                            g.DrawString("√", fonttype1, Brushes.Black, lnn + offset, yy - 12)
                             ' okuri = 6 marks that the numerator holds a root and okuri2 is where
                             ' its overline starts. okuri4 moves the denominator 2 px right, and
                             ' okuri widens the bar by 6 px.
@@ -388,17 +388,17 @@ Public Class Form62
                             lnn2 = lnn
                             zz3 = zz1.Length - zz1.IndexOf("√")
                         ElseIf zz1.Substring(i1, 1) = "Æ" Then
-                            g.DrawString("+", fonttype1, Brushes.Black, CSng(lnn + offset), CSng(yy - 14))
-                            g.DrawString("-", fonttype1, Brushes.Black, CSng(lnn + offset), CSng(yy - 4))
+                            g.DrawString("+", fonttype1, Brushes.Black, lnn + offset, yy - 14)
+                            g.DrawString("-", fonttype1, Brushes.Black, lnn + offset, yy - 4)
                             lnn = lnn + 14
                         ElseIf zz1.Substring(i1, 1) = "^" Then 'べき乗
-                            g.DrawString("2", fonttype2, Brushes.Black, CSng(lnn + offset + 4), CSng(yy - 12))
+                            g.DrawString("2", fonttype2, Brushes.Black, lnn + offset + 4, yy - 12)
                             lnn = lnn + 10 '全角 
                         Else
                             If zz1.Substring(i1, 1) >= "a" And zz1.Substring(i1, 1) <= "z" Then
-                                g.DrawString(zz1.Substring(i1, 1), fonttype3, Brushes.Black, CSng(lnn + offset), CSng(yy - 12 - 5 + 2))
+                                g.DrawString(zz1.Substring(i1, 1), fonttype3, Brushes.Black, lnn + offset, yy - 12 - 5 + 2)
                             Else
-                                g.DrawString(zz1.Substring(i1, 1), fonttype1, Brushes.Black, CSng(lnn + offset), CSng(yy - 12))
+                                g.DrawString(zz1.Substring(i1, 1), fonttype1, Brushes.Black, lnn + offset, yy - 12)
                             End If
                             lnn = lnn + 14
                         End If
@@ -415,33 +415,33 @@ Public Class Form62
                     ' 15 px per character from the √ onward, less 7.
                     ' A + or - after the root ends it there instead.
                     If zz1.IndexOf("√") >= 0 Then
-                        g.DrawLine(pen1b, CSng(lnn2 + offset), CSng(yy - 11), CSng(If(okuri3 > 0, okuri3 + offset, lnn2 + offset + 15 * zz3 - 7)), CSng(yy - 11))
+                        g.DrawLine(pen1b, lnn2 + offset, yy - 11, If(okuri3 > 0, okuri3 + offset, lnn2 + offset + 15 * zz3 - 7), yy - 11)
                     End If
                     For i1 = 0 To zz2.Length - 1
                         If zz2.Substring(i1, 1) >= "a" And zz2.Substring(i1, 1) <= "z" Then
-                            g.DrawString(zz2.Substring(i1, 1), fonttype3, Brushes.Black, CSng(xx + zengw + 5 + 15 * i1), CSng(23 + yy - 12 - 5 + 2))
+                            g.DrawString(zz2.Substring(i1, 1), fonttype3, Brushes.Black, xx + zengw + 5 + 15 * i1, 23 + yy - 12 - 5 + 2)
                         ElseIf zz2.Substring(i1, 1) = "^" Then 'べき乗
-                            g.DrawString("2", fonttype2, Brushes.Black, CSng(xx + zengw + 5 + 15 * i1), CSng(23 + yy - 12 + 2))
+                            g.DrawString("2", fonttype2, Brushes.Black, xx + zengw + 5 + 15 * i1, 23 + yy - 12 + 2)
                         ElseIf zz2.Substring(i1, 1) = "ß" Then
-                            g.DrawString("√", fonttype1, Brushes.Black, CSng(xx + zengw + 5 + 15 * i1), CSng(23 + yy - 8))
+                            g.DrawString("√", fonttype1, Brushes.Black, xx + zengw + 5 + 15 * i1, 23 + yy - 8)
                             rui = True
-                            g.DrawLine(pen1b, CSng(xx + zengw + 15 + 15 * (i1 + 1)), CSng(25 + yy - 9), CSng(xx + zengw + 15 + 15 * (i1 + 1) + 10), CSng(25 + yy - 9))
+                            g.DrawLine(pen1b, xx + zengw + 15 + 15 * (i1 + 1), 25 + yy - 9, xx + zengw + 15 + 15 * (i1 + 1) + 10, 25 + yy - 9)
                         ElseIf zz2.Substring(i1, 1) = "á" Then
-                            g.DrawString("√", fonttype1, Brushes.Black, CSng(xx + zengw + 5 + 15 * i1), CSng(23 + yy - 8))
+                            g.DrawString("√", fonttype1, Brushes.Black, xx + zengw + 5 + 15 * i1, 23 + yy - 8)
                             rui = True
-                            g.DrawLine(pen1b, CSng(xx + zengw + 15 + 15 * (i1 + 1)), CSng(25 + yy - 9), CSng(xx + zengw + 15 + 15 * (i1 + 1) + 25), CSng(25 + yy - 9))
+                            g.DrawLine(pen1b, xx + zengw + 15 + 15 * (i1 + 1), 25 + yy - 9, xx + zengw + 15 + 15 * (i1 + 1) + 25, 25 + yy - 9)
                         Else
                             If rui = False Then
-                                g.DrawString(zz2.Substring(i1, 1), fonttype1, Brushes.Black, CSng(xx + zengw + 5 + 15 * i1), CSng(23 + yy - 12))
+                                g.DrawString(zz2.Substring(i1, 1), fonttype1, Brushes.Black, xx + zengw + 5 + 15 * i1, 23 + yy - 12)
                             Else
-                                g.DrawString(zz2.Substring(i1, 1), fonttype1, Brushes.Black, CSng(xx + zengw + 5 + 15 * i1), CSng(23 + yy - 8))
+                                g.DrawString(zz2.Substring(i1, 1), fonttype1, Brushes.Black, xx + zengw + 5 + 15 * i1, 23 + yy - 8)
                             End If
                         End If
                     Next
                     ' Here the bar follows the denominator at 13 px per character plus 5. A
                     ' 3-character denominator gives offset2 = 44 and a 52 px bar.
                     offset2 = zz2.ToString.Length * 13 + 5
-                    g.DrawLine(pen1b, CSng(xx + zengw + 5), CSng(25 + yy - 12), CSng(xx + zengw + offset2 + 13), CSng(25 + yy - 12))
+                    g.DrawLine(pen1b, xx + zengw + 5, 25 + yy - 12, xx + zengw + offset2 + 13, 25 + yy - 12)
                     '分母表示
                     zengw = zengw + offset2 + 7 + 5
                     ' Counts the denominator length plus one toward the wrap limit, whatever the
@@ -458,23 +458,23 @@ Public Class Form62
                     '分子表示
                     For i1 = 0 To zz1.Length - 1
                         If zz1.Substring(i1, 1) = "√" Then
-                            g.DrawString("√", fonttype1, Brushes.Black, CSng(lnn), CSng(yy - 12))
+                            g.DrawString("√", fonttype1, Brushes.Black, lnn, yy - 12)
                             okuri2 = lnn + 15 + 5 '左から始まる線の長さ
                             lnn = lnn + 15 + 2 '戻り始点
                             okuri = 6 '戻り長さ
                             okuri4 = 2
                         ElseIf zz1.Substring(i1, 1) = "Æ" Then
-                            g.DrawString("+", fonttype1, Brushes.Black, CSng(lnn), CSng(yy - 14))
-                            g.DrawString("-", fonttype1, Brushes.Black, CSng(lnn), CSng(yy - 4))
+                            g.DrawString("+", fonttype1, Brushes.Black, lnn, yy - 14)
+                            g.DrawString("-", fonttype1, Brushes.Black, lnn, yy - 4)
                             lnn = lnn + 14
                         ElseIf zz1.Substring(i1, 1) = "^" Then 'べき乗
-                            g.DrawString("2", fonttype2, Brushes.Black, CSng(lnn + 4), CSng(yy - 12))
+                            g.DrawString("2", fonttype2, Brushes.Black, lnn + 4, yy - 12)
                             lnn = lnn + 10 '全角 
                         Else
                             If zz1.Substring(i1, 1) >= "a" And zz1.Substring(i1, 1) <= "z" Then
-                                g.DrawString(zz1.Substring(i1, 1), fonttype3, Brushes.Black, CSng(lnn), CSng(yy - 12 - 5 + 2))
+                                g.DrawString(zz1.Substring(i1, 1), fonttype3, Brushes.Black, lnn, yy - 12 - 5 + 2)
                             Else
-                                g.DrawString(zz1.Substring(i1, 1), fonttype1, Brushes.Black, CSng(lnn), CSng(yy - 12))
+                                g.DrawString(zz1.Substring(i1, 1), fonttype1, Brushes.Black, lnn, yy - 12)
                             End If
                             lnn = lnn + 14
                         End If
@@ -487,43 +487,43 @@ Public Class Form62
                     If okuri = 6 Then
                         okuri1 = lnn + 5
                         If okuri1 > okuri3 And okuri3 > 0 Then
-                            g.DrawLine(pen1b, okuri2, CSng(yy - 11), okuri3, CSng(yy - 11))
+                            g.DrawLine(pen1b, okuri2, yy - 11, okuri3, yy - 11)
                         Else
-                            g.DrawLine(pen1b, okuri2, CSng(yy - 11), okuri1, CSng(yy - 11)) '戻り線
+                            g.DrawLine(pen1b, okuri2, yy - 11, okuri1, yy - 11) '戻り線
                         End If
                     End If
                     '分母表示
                     For i1 = 0 To zz2.Length - 1
                         If zz2.Substring(i1, 1) >= "a" And zz2.Substring(i1, 1) <= "z" Then
-                            g.DrawString(zz2.Substring(i1, 1), fonttype3, Brushes.Black, CSng(xx + zengw + 5 + offset + okuri4 + 15 * i1), CSng(23 + yy - 12 - 5 + 2))
+                            g.DrawString(zz2.Substring(i1, 1), fonttype3, Brushes.Black, xx + zengw + 5 + offset + okuri4 + 15 * i1, 23 + yy - 12 - 5 + 2)
                         ElseIf zz2.Substring(i1, 1) = "^" Then 'べき乗
-                            g.DrawString("2", fonttype2, Brushes.Black, CSng(xx + zengw + 5 + offset + okuri4 + 15 * i1), CSng(23 + yy - 12 + 2))
+                            g.DrawString("2", fonttype2, Brushes.Black, xx + zengw + 5 + offset + okuri4 + 15 * i1, 23 + yy - 12 + 2)
                         ElseIf zz2.Substring(i1, 1) = "ß" Then
-                            g.DrawString("√", fonttype1, Brushes.Black, CSng(xx + zengw + 5 + offset + okuri4 + 15 * i1), CSng(23 + yy - 8))
+                            g.DrawString("√", fonttype1, Brushes.Black, xx + zengw + 5 + offset + okuri4 + 15 * i1, 23 + yy - 8)
                             rui = True
-                            g.DrawLine(pen1b, CSng(xx + zengw + 15 + offset + okuri4 + 15 * (i1 + 1)), CSng(25 + yy - 9), CSng(xx + zengw + 15 + offset + okuri4 + 15 * (i1 + 1) + 10), CSng(25 + yy - 9))
+                            g.DrawLine(pen1b, xx + zengw + 15 + offset + okuri4 + 15 * (i1 + 1), 25 + yy - 9, xx + zengw + 15 + offset + okuri4 + 15 * (i1 + 1) + 10, 25 + yy - 9)
                         ElseIf zz2.Substring(i1, 1) = "á" Then
-                            g.DrawString("√", fonttype1, Brushes.Black, CSng(xx + zengw + 5 + offset + okuri4 + 15 * i1), CSng(23 + yy - 8))
+                            g.DrawString("√", fonttype1, Brushes.Black, xx + zengw + 5 + offset + okuri4 + 15 * i1, 23 + yy - 8)
                             rui = True
-                            g.DrawLine(pen1b, CSng(xx + zengw + 15 + offset + okuri4 + 15 * (i1 + 1)), CSng(25 + yy - 9), CSng(xx + zengw + 15 + offset + okuri4 + 15 * (i1 + 1) + 25), CSng(25 + yy - 9))
+                            g.DrawLine(pen1b, xx + zengw + 15 + offset + okuri4 + 15 * (i1 + 1), 25 + yy - 9, xx + zengw + 15 + offset + okuri4 + 15 * (i1 + 1) + 25, 25 + yy - 9)
                         Else
                             If rui = False Then
-                                g.DrawString(zz2.Substring(i1, 1), fonttype1, Brushes.Black, CSng(xx + zengw + 5 + offset + okuri4 + 15 * i1), CSng(23 + yy - 12))
+                                g.DrawString(zz2.Substring(i1, 1), fonttype1, Brushes.Black, xx + zengw + 5 + offset + okuri4 + 15 * i1, 23 + yy - 12)
                             Else
-                                g.DrawString(zz2.Substring(i1, 1), fonttype1, Brushes.Black, CSng(xx + zengw + 5 + offset + okuri4 + 15 * i1), CSng(23 + yy - 8))
+                                g.DrawString(zz2.Substring(i1, 1), fonttype1, Brushes.Black, xx + zengw + 5 + offset + okuri4 + 15 * i1, 23 + yy - 8)
                             End If
                         End If
                     Next
                     ' With no root, a numerator of "12" gives offset2 = 33, a 35 px bar and a 40
                     ' px advance. A root adds 6 px to both.
                     offset2 = zz1.ToString.Length * 14 + 5
-                    g.DrawLine(pen1b, CSng(xx + zengw + 5), CSng(25 + yy - 12), CSng(xx + zengw + offset2 + 7 + okuri), CSng(25 + yy - 12))
+                    g.DrawLine(pen1b, xx + zengw + 5, 25 + yy - 12, xx + zengw + offset2 + 7 + okuri, 25 + yy - 12)
                     zengw = zengw + offset2 + 7 + 5 + okuri - 5
                     zengw2 = zengw2 + zz1.ToString.Length + 1
                 End If
 
             Else
-                g.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype1, Brushes.Black, CSng(xx + zengw), CSng(yy))
+                g.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype1, Brushes.Black, xx + zengw, yy)
                 ' Equal length and byte count means a half-width character: 14 px and one unit.
                 ' Anything else is full-width: 28 px and two units.
                 If Microsoft.VisualBasic.Left(st, 1).Length = LenB(Microsoft.VisualBasic.Left(st, 1)) Then  '半角
@@ -546,7 +546,7 @@ Public Class Form62
                 ' one. The current character is still first in st, so Mid(st, 2, 1) is the next
                 ' one. It is removed here, and the appended space keeps the pass count in step.
                 If (Mid(st, 2, 1) = "。" Or Mid(st, 2, 1) = "，" Or Mid(st, 2, 1) = "," Or Mid(st, 2, 1) = "｡") Then
-                    g.DrawString(Mid(st, 2, 1), fonttype1, Brushes.Black, CSng(xx + zengw), CSng(yy))
+                    g.DrawString(Mid(st, 2, 1), fonttype1, Brushes.Black, xx + zengw, yy)
                     st = st & " "
                     st = st.Remove(0, 1)
                 End If
@@ -595,7 +595,7 @@ Public Class Form62
         zengw2 = 0  '全角幅
         For x1 = 1 To st.Length '全体文字数
             If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, 1) <= "z" Then
-                g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, CSng(xx + zengw), CSng(yy - 6 + 2))
+                g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, xx + zengw, yy - 6 + 2)
                 If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
                     zengw = zengw + 22
                 Else
@@ -603,12 +603,12 @@ Public Class Form62
                 End If
                 zengw2 = zengw2 + 1 'アルファベット
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "~" Then
-                g3.DrawString("3", fonttype2, Brushes.Black, CSng(xx + zengw + 3), CSng(yy))
+                g3.DrawString("3", fonttype2, Brushes.Black, xx + zengw + 3, yy)
                 zengw = zengw + 12 '全角 
                 zengw2 = zengw2 + 1 '全角 
 
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "¡" Then
-                g3.DrawString("4", fonttype2, Brushes.Black, CSng(xx + zengw + 3), CSng(yy))
+                g3.DrawString("4", fonttype2, Brushes.Black, xx + zengw + 3, yy)
                 zengw = zengw + 12 '全角 
                 zengw2 = zengw2 + 1 '全角 
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Í" Then
@@ -645,11 +645,11 @@ Public Class Form62
                     kk = kk & " "
                 Next k1
                 st = st.Remove(0, zz) & kk
-                g3.DrawString("√", fonttype1, Brushes.Black, CSng(xx + zengw + 3), CSng(yy))
-                g3.DrawString(zz1, fonttype1, Brushes.Black, CSng(xx + zengw + 3 + 19), CSng(yy))
+                g3.DrawString("√", fonttype1, Brushes.Black, xx + zengw + 3, yy)
+                g3.DrawString(zz1, fonttype1, Brushes.Black, xx + zengw + 3 + 19, yy)
                 zengw = zengw + zz1.Length * 16 + 24
                 zengw2 = zengw2 + zz1.Length + 1
-                g3.DrawLine(pen1b, CSng(xx + zengw - zz1.Length * 16), CSng(yy + 1), CSng(xx + zengw), CSng(yy + 1))
+                g3.DrawLine(pen1b, xx + zengw - zz1.Length * 16, yy + 1, xx + zengw, yy + 1)
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "@" Then
                 st = st.Remove(0, 1) & "   "
                 zz = st.IndexOf("@")
@@ -659,7 +659,7 @@ Public Class Form62
                     kk = kk & " "
                 Next k1
                 st = st.Remove(0, zz) & kk
-                g3.DrawString(zz1, fonttype1, Brushes.Black, CSng(xx + zengw + 3), CSng(yy))
+                g3.DrawString(zz1, fonttype1, Brushes.Black, xx + zengw + 3, yy)
                 zengw = zengw + zz1.Length * 16
                 zengw2 = zengw2 + zz1.Length
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "¢" Then '⌒
@@ -671,25 +671,25 @@ Public Class Form62
                     kk = kk & " "
                 Next k1
                 st = st.Remove(0, zz) & kk
-                g3.DrawString(zz1, fonttype1, Brushes.Black, CSng(xx + zengw + 3), CSng(yy))
+                g3.DrawString(zz1, fonttype1, Brushes.Black, xx + zengw + 3, yy)
                 zengw = zengw + zz1.Length * 16
                 zengw2 = zengw2 + zz1.Length
                 g3.DrawArc(pen1b, xx + zengw - zz1.Length * 8 - 8, yy - 2, 24, 10, 185, 170)
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Æ" Then '複合数
-                g3.DrawString("+", fonttype1, Brushes.Black, CSng(xx + zengw + 3), CSng(yy - 2))
-                g3.DrawString("-", fonttype1, Brushes.Black, CSng(xx + zengw + 3), CSng(yy + 8))
+                g3.DrawString("+", fonttype1, Brushes.Black, xx + zengw + 3, yy - 2)
+                g3.DrawString("-", fonttype1, Brushes.Black, xx + zengw + 3, yy + 8)
                 zengw = zengw + 17 '全角
                 zengw2 = zengw2 + 1
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "^" Then 'べき乗
-                g3.DrawString("2", fonttype2, Brushes.Black, CSng(xx + zengw + 3), CSng(yy))
+                g3.DrawString("2", fonttype2, Brushes.Black, xx + zengw + 3, yy)
                 zengw = zengw + 12 '全角 
                 zengw2 = zengw2 + 1 '全角 
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ò" Then 'べき乗
-                g3.DrawString("2", fonttype2, Brushes.Black, CSng(xx + zengw + 3), CSng(yy - 12))
+                g3.DrawString("2", fonttype2, Brushes.Black, xx + zengw + 3, yy - 12)
                 zengw = zengw + 12 '全角 
                 zengw2 = zengw2 + 1 '全角 
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ó" Then 'べき乗
-                g3.DrawString("3", fonttype2, Brushes.Black, CSng(xx + zengw + 3), CSng(yy - 12))
+                g3.DrawString("3", fonttype2, Brushes.Black, xx + zengw + 3, yy - 12)
                 zengw = zengw + 12 '全角 
                 zengw2 = zengw2 + 1 '全角 
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "#" Then
@@ -705,11 +705,11 @@ Public Class Form62
                 '文字によりバーを移動
 
                 If zz1 = "0" Then
-                    g3.DrawString("0", fonttype1, Brushes.Black, CSng(xx + zengw), CSng(yy))
+                    g3.DrawString("0", fonttype1, Brushes.Black, xx + zengw, yy)
                     zengw = zengw + 15 '全角
                     zengw2 = zengw2 + 1
                 ElseIf zz2 = "1" Then
-                    g3.DrawString(zz1, fonttype1, Brushes.Black, CSng(xx + zengw), CSng(yy))
+                    g3.DrawString(zz1, fonttype1, Brushes.Black, xx + zengw, yy)
                     zengw = zengw + zz1.Length * 15 '全角
                     zengw2 = zengw2 + zz1.ToString.Length
                 ElseIf zz1.ToString.Length < zz2.ToString.Length Then '分子の桁数が少ない場合
@@ -722,23 +722,23 @@ Public Class Form62
                     okuri = 0
                     For i1 = 0 To zz1.Length - 1
                         If zz1.Substring(i1, 1) = "√" Then
-                            g3.DrawString("√", fonttype1, Brushes.Black, CSng(lnn + offset), CSng(yy - 12))
+                            g3.DrawString("√", fonttype1, Brushes.Black, lnn + offset, yy - 12)
                             okuri2 = lnn + 15 + 5 '左から始まる線の長さ
                             lnn = lnn + 15 + 2 '戻り始点
                             okuri = 6 '戻り長さ
                             okuri4 = 2
                         ElseIf zz1.Substring(i1, 1) = "Æ" Then
-                            g3.DrawString("+", fonttype1, Brushes.Black, CSng(lnn + offset), CSng(yy - 14))
-                            g3.DrawString("-", fonttype1, Brushes.Black, CSng(lnn + offset), CSng(yy - 4))
+                            g3.DrawString("+", fonttype1, Brushes.Black, lnn + offset, yy - 14)
+                            g3.DrawString("-", fonttype1, Brushes.Black, lnn + offset, yy - 4)
                             lnn = lnn + 14
                         ElseIf zz1.Substring(i1, 1) = "^" Then 'べき乗
-                            g3.DrawString("2", fonttype2, Brushes.Black, CSng(lnn + offset + 4), CSng(yy - 12))
+                            g3.DrawString("2", fonttype2, Brushes.Black, lnn + offset + 4, yy - 12)
                             lnn = lnn + 10 '全角 
                         Else
                             If zz1.Substring(i1, 1) >= "a" And zz1.Substring(i1, 1) <= "z" Then
-                                g3.DrawString(zz1.Substring(i1, 1), fonttype3, Brushes.Black, CSng(lnn + offset), CSng(yy - 12 - 5 + 2))
+                                g3.DrawString(zz1.Substring(i1, 1), fonttype3, Brushes.Black, lnn + offset, yy - 12 - 5 + 2)
                             Else
-                                g3.DrawString(zz1.Substring(i1, 1), fonttype1, Brushes.Black, CSng(lnn + offset), CSng(yy - 12))
+                                g3.DrawString(zz1.Substring(i1, 1), fonttype1, Brushes.Black, lnn + offset, yy - 12)
                             End If
                             lnn = lnn + 14
                         End If
@@ -749,17 +749,17 @@ Public Class Form62
                         End If
                     Next
                     If zz1.IndexOf("√") >= 0 Then
-                        g3.DrawLine(pen1b, CSng(okuri2 - 3 + offset), CSng(yy - 11), CSng(If(okuri3 > 0, okuri3 + offset, okuri2 - 3 + offset + 15 * (zz1.Length - zz1.IndexOf("√")) - 7)), CSng(yy - 11))
+                        g3.DrawLine(pen1b, okuri2 - 3 + offset, yy - 11, If(okuri3 > 0, okuri3 + offset, okuri2 - 3 + offset + 15 * (zz1.Length - zz1.IndexOf("√")) - 7), yy - 11)
                     End If
                     For i1 = 0 To zz2.Length - 1
                         If zz2.Substring(i1, 1) >= "a" And zz2.Substring(i1, 1) <= "z" Then
-                            g3.DrawString(zz2.Substring(i1, 1), fonttype3, Brushes.Black, CSng(xx + zengw + 5 + 15 * i1), CSng(23 + yy - 12 - 5 + 2))
+                            g3.DrawString(zz2.Substring(i1, 1), fonttype3, Brushes.Black, xx + zengw + 5 + 15 * i1, 23 + yy - 12 - 5 + 2)
                         Else
-                            g3.DrawString(zz2.Substring(i1, 1), fonttype1, Brushes.Black, CSng(xx + zengw + 5 + 15 * i1), CSng(23 + yy - 12))
+                            g3.DrawString(zz2.Substring(i1, 1), fonttype1, Brushes.Black, xx + zengw + 5 + 15 * i1, 23 + yy - 12)
                         End If
                     Next
                     offset2 = zz2.ToString.Length * 13 + 5
-                    g3.DrawLine(pen1b, CSng(xx + zengw + 5), CSng(25 + yy - 12), CSng(xx + zengw + offset2 + 13), CSng(25 + yy - 12))
+                    g3.DrawLine(pen1b, xx + zengw + 5, 25 + yy - 12, xx + zengw + offset2 + 13, 25 + yy - 12)
                     '分母表示
                     zengw = zengw + offset2 + 7 + 5
                     zengw2 = zengw2 + zz2.ToString.Length + 1
@@ -774,23 +774,23 @@ Public Class Form62
                     '分子表示
                     For i1 = 0 To zz1.Length - 1
                         If zz1.Substring(i1, 1) = "√" Then
-                            g3.DrawString("√", fonttype1, Brushes.Black, CSng(lnn), CSng(yy - 12))
+                            g3.DrawString("√", fonttype1, Brushes.Black, lnn, yy - 12)
                             okuri2 = lnn + 15 + 5 '左から始まる線の長さ
                             lnn = lnn + 15 + 2 '戻り始点
                             okuri = 6 '戻り長さ
                             okuri4 = 2
                         ElseIf zz1.Substring(i1, 1) = "Æ" Then
-                            g3.DrawString("+", fonttype1, Brushes.Black, CSng(lnn), CSng(yy - 14))
-                            g3.DrawString("-", fonttype1, Brushes.Black, CSng(lnn), CSng(yy - 4))
+                            g3.DrawString("+", fonttype1, Brushes.Black, lnn, yy - 14)
+                            g3.DrawString("-", fonttype1, Brushes.Black, lnn, yy - 4)
                             lnn = lnn + 14
                         ElseIf zz1.Substring(i1, 1) = "^" Then 'べき乗
-                            g3.DrawString("2", fonttype2, Brushes.Black, CSng(lnn + 4), CSng(yy - 12))
+                            g3.DrawString("2", fonttype2, Brushes.Black, lnn + 4, yy - 12)
                             lnn = lnn + 10 '全角 
                         Else
                             If zz1.Substring(i1, 1) >= "a" And zz1.Substring(i1, 1) <= "z" Then
-                                g3.DrawString(zz1.Substring(i1, 1), fonttype3, Brushes.Black, CSng(lnn), CSng(yy - 12 - 5 + 2))
+                                g3.DrawString(zz1.Substring(i1, 1), fonttype3, Brushes.Black, lnn, yy - 12 - 5 + 2)
                             Else
-                                g3.DrawString(zz1.Substring(i1, 1), fonttype1, Brushes.Black, CSng(lnn), CSng(yy - 12))
+                                g3.DrawString(zz1.Substring(i1, 1), fonttype1, Brushes.Black, lnn, yy - 12)
                             End If
                             lnn = lnn + 14
                         End If
@@ -803,27 +803,27 @@ Public Class Form62
                     If okuri = 6 Then
                         okuri1 = lnn + 5
                         If okuri1 > okuri3 And okuri3 > 0 Then
-                            g3.DrawLine(pen1b, okuri2, CSng(yy - 11), okuri3, CSng(yy - 11))
+                            g3.DrawLine(pen1b, okuri2, yy - 11, okuri3, yy - 11)
                         Else
-                            g3.DrawLine(pen1b, okuri2, CSng(yy - 11), okuri1, CSng(yy - 11)) '戻り線
+                            g3.DrawLine(pen1b, okuri2, yy - 11, okuri1, yy - 11) '戻り線
                         End If
                     End If
                     '分母表示
                     For i1 = 0 To zz2.Length - 1
                         If zz2.Substring(i1, 1) >= "a" And zz2.Substring(i1, 1) <= "z" Then
-                            g3.DrawString(zz2.Substring(i1, 1), fonttype3, Brushes.Black, CSng(xx + zengw + 5 + offset + okuri4 + 15 * i1), CSng(23 + yy - 12 - 5 + 2))
+                            g3.DrawString(zz2.Substring(i1, 1), fonttype3, Brushes.Black, xx + zengw + 5 + offset + okuri4 + 15 * i1, 23 + yy - 12 - 5 + 2)
                         Else
-                            g3.DrawString(zz2.Substring(i1, 1), fonttype1, Brushes.Black, CSng(xx + zengw + 5 + offset + okuri4 + 15 * i1), CSng(23 + yy - 12))
+                            g3.DrawString(zz2.Substring(i1, 1), fonttype1, Brushes.Black, xx + zengw + 5 + offset + okuri4 + 15 * i1, 23 + yy - 12)
                         End If
                     Next
                     offset2 = zz1.ToString.Length * 14 + 5
-                    g3.DrawLine(pen1b, CSng(xx + zengw + 5), CSng(25 + yy - 12), CSng(xx + zengw + offset2 + 7 + okuri), CSng(25 + yy - 12))
+                    g3.DrawLine(pen1b, xx + zengw + 5, 25 + yy - 12, xx + zengw + offset2 + 7 + okuri, 25 + yy - 12)
                     zengw = zengw + offset2 + 7 + 5 + okuri - 5
                     zengw2 = zengw2 + zz1.ToString.Length + 1
                 End If
 
             Else
-                g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype1, Brushes.Black, CSng(xx + zengw), CSng(yy))
+                g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype1, Brushes.Black, xx + zengw, yy)
                 If Microsoft.VisualBasic.Left(st, 1).Length = LenB(Microsoft.VisualBasic.Left(st, 1)) Then  '半角
                     zengw = zengw + 14
                     zengw2 = zengw2 + 1
@@ -839,7 +839,7 @@ Public Class Form62
             '改行処理
             If zengw2 >= su * 2 Or zengw > 27 * su Then
                 If (Mid(st, 2, 1) = "。" Or Mid(st, 2, 1) = "，" Or Mid(st, 2, 1) = "," Or Mid(st, 2, 1) = "｡") Then
-                    g3.DrawString(Mid(st, 2, 1), fonttype1, Brushes.Black, CSng(xx + zengw), CSng(yy))
+                    g3.DrawString(Mid(st, 2, 1), fonttype1, Brushes.Black, xx + zengw, yy)
                     st = st & " "
                     st = st.Remove(0, 1)
                 End If
@@ -879,13 +879,13 @@ Public Class Form62
     Sub Zukei1(ByVal x1 As Integer, ByVal x2 As Integer)
         pg.FillRectangle(Brushes.White, 0, 0, 600, 600)
         For x = 0 To x2 - 1
-            pg.DrawLine(pen2b, 100, CSng(200 + 50 * x), 100 + 70 * (x1 - 1), CSng(200 + 50 * x))
+            pg.DrawLine(pen2b, 100, 200 + 50 * x, 100 + 70 * (x1 - 1), 200 + 50 * x)
         Next
         For x = 0 To x1 - 1
-            pg.DrawLine(pen2b, 100 + 70 * x, CSng(200), 100 + 70 * x, CSng(200 + 50 * (x2 - 1)))
+            pg.DrawLine(pen2b, 100 + 70 * x, 200, 100 + 70 * x, 200 + 50 * (x2 - 1))
         Next
-        pg.DrawString("出発", fnt, Brushes.Black, 40, CSng(200 + 50 * (x2 - 1)))
-        pg.DrawString("終点", fnt, Brushes.Black, CSng(100 + 70 * (x1 - 1)), CSng(180))
+        pg.DrawString("出発", fnt, Brushes.Black, 40, 200 + 50 * (x2 - 1))
+        pg.DrawString("終点", fnt, Brushes.Black, 100 + 70 * (x1 - 1), 180)
 
     End Sub
     ''' <summary>
@@ -897,11 +897,11 @@ Public Class Form62
         pg.FillRectangle(Brushes.White, 0, 0, 600, 600)
         pg.DrawLine(pen2b, 500, 200, 500 + 40, 200)
         For x = 0 To x1 - 1
-            pg.DrawLine(pen2b, 500 - 40 * x, CSng(200 + x * 20), CSng(500 - 40 * x), CSng(220 + x * 20))
-            pg.DrawLine(pen2b, 500 - 40 * x, CSng(220 + x * 20), CSng(500 - 40 * (x + 1)), CSng(220 + x * 20))
+            pg.DrawLine(pen2b, 500 - 40 * x, 200 + x * 20, 500 - 40 * x, 220 + x * 20)
+            pg.DrawLine(pen2b, 500 - 40 * x, 220 + x * 20, 500 - 40 * (x + 1), 220 + x * 20)
         Next
-        pg.DrawLine(pen2b, CSng(500 - 40 * (x1 - 1) - 50), CSng(220 + (x1 - 1) * 20), CSng(500 - 40 * x1), CSng(220 + (x1 - 1) * 20))
-        pg.DrawString("床", fnt, Brushes.Black, 500 - 40 * (x1 - 1) - 50, CSng(220 + (x1 - 1) * 20))
+        pg.DrawLine(pen2b, 500 - 40 * (x1 - 1) - 50, 220 + (x1 - 1) * 20, 500 - 40 * x1, 220 + (x1 - 1) * 20)
+        pg.DrawString("床", fnt, Brushes.Black, 500 - 40 * (x1 - 1) - 50, 220 + (x1 - 1) * 20)
     End Sub
     ''' <summary>
     ''' The same grid as Zukei1, plus a dot labelled Ａ at the 1-based grid point (x4, x5), with x5
@@ -910,16 +910,16 @@ Public Class Form62
     Sub Zukei3(x1 As Integer, x2 As Integer, x4 As Integer, x5 As Integer)
         pg.FillRectangle(Brushes.White, 0, 0, 600, 600)
         For x = 0 To x2 - 1
-            pg.DrawLine(pen2b, 100, CSng(200 + 50 * x), 100 + 70 * (x1 - 1), CSng(200 + 50 * x))
+            pg.DrawLine(pen2b, 100, 200 + 50 * x, 100 + 70 * (x1 - 1), 200 + 50 * x)
         Next
         For x = 0 To x1 - 1
-            pg.DrawLine(pen2b, 100 + 70 * x, CSng(200), 100 + 70 * x, CSng(200 + 50 * (x2 - 1)))
+            pg.DrawLine(pen2b, 100 + 70 * x, 200, 100 + 70 * x, 200 + 50 * (x2 - 1))
         Next
-        pg.FillEllipse(Brushes.Black, CSng(100 + (x4 - 1) * 70 - 4), CSng(200 + 50 * (x5 - 1) - 4), 8, 8)
-        pg.DrawString("Ａ", fnt, Brushes.Black, CSng(100 + (x4 - 1) * 70), CSng(200 + 50 * (x5 - 1)))
+        pg.FillEllipse(Brushes.Black, 100 + (x4 - 1) * 70 - 4, 200 + 50 * (x5 - 1) - 4, 8, 8)
+        pg.DrawString("Ａ", fnt, Brushes.Black, 100 + (x4 - 1) * 70, 200 + 50 * (x5 - 1))
 
-        pg.DrawString("出発", fnt, Brushes.Black, 40, CSng(200 + 50 * (x2 - 1)))
-        pg.DrawString("終点", fnt, Brushes.Black, CSng(100 + 70 * (x1 - 1)), CSng(180))
+        pg.DrawString("出発", fnt, Brushes.Black, 40, 200 + 50 * (x2 - 1))
+        pg.DrawString("終点", fnt, Brushes.Black, 100 + 70 * (x1 - 1), 180)
     End Sub
 
     ''' <summary>
@@ -975,10 +975,10 @@ Public Class Form62
                         Case 3
                             kaigyou = 1290
                     End Select
-                    g.DrawString(StrConv(k.ToString, VbStrConv.Wide) & ".", fnt, Brushes.Black, 0, CSng(moniti(1) + 13 + kaigyou))
-                    g.DrawString("(1)", fnt, Brushes.Black, 20, CSng(moniti(2) + 13 + kaigyou))
-                    g.DrawString("(2)", fnt, Brushes.Black, 20, CSng(moniti(3) + 13 + kaigyou))
-                    g.DrawString("(3)", fnt, Brushes.Black, 20, CSng(moniti(4) + 13 + kaigyou))
+                    g.DrawString(StrConv(k.ToString, VbStrConv.Wide) & ".", fnt, Brushes.Black, 0, moniti(1) + 13 + kaigyou)
+                    g.DrawString("(1)", fnt, Brushes.Black, 20, moniti(2) + 13 + kaigyou)
+                    g.DrawString("(2)", fnt, Brushes.Black, 20, moniti(3) + 13 + kaigyou)
+                    g.DrawString("(3)", fnt, Brushes.Black, 20, moniti(4) + 13 + kaigyou)
                     ' The main text wraps at 20 full-width characters and the sub-questions,
                     ' indented to x = 50, at 18. moniti(1) to moniti(4) set their heights within a
                     ' row. Problem k reads mondai(k), (10 + k), (20 + k) and (30 + k), and the
@@ -987,10 +987,10 @@ Public Class Form62
                     gyou2(50, moniti(2) + kaigyou, mondai(10 + k), 18)
                     gyou2(50, moniti(3) + kaigyou, mondai(20 + k), 18)
                     gyou2(50, moniti(4) + kaigyou, mondai(30 + k), 18)
-                    g.DrawString(StrConv((k + 3).ToString, VbStrConv.Wide) & ".", fnt, Brushes.Black, CSng(0 + offset), CSng(moniti(1) + 13 + kaigyou))
-                    g.DrawString("(1)", fnt, Brushes.Black, CSng(20 + offset), CSng(moniti(2) + 13 + kaigyou))
-                    g.DrawString("(2)", fnt, Brushes.Black, CSng(20 + offset), CSng(moniti(3) + 13 + kaigyou))
-                    g.DrawString("(3)", fnt, Brushes.Black, CSng(20 + offset), CSng(moniti(4) + 13 + kaigyou))
+                    g.DrawString(StrConv((k + 3).ToString, VbStrConv.Wide) & ".", fnt, Brushes.Black, 0 + offset, moniti(1) + 13 + kaigyou)
+                    g.DrawString("(1)", fnt, Brushes.Black, 20 + offset, moniti(2) + 13 + kaigyou)
+                    g.DrawString("(2)", fnt, Brushes.Black, 20 + offset, moniti(3) + 13 + kaigyou)
+                    g.DrawString("(3)", fnt, Brushes.Black, 20 + offset, moniti(4) + 13 + kaigyou)
                     gyou2(20 + offset, moniti(1) + kaigyou, mondai(3 + k), 20)
                     gyou2(50 + offset, moniti(2) + kaigyou, mondai(13 + k), 18)
                     gyou2(50 + offset, moniti(3) + kaigyou, mondai(23 + k), 18)
@@ -1008,9 +1008,9 @@ Public Class Form62
                         Case 3
                             kaigyou = 1290
                     End Select
-                    g.DrawString(StrConv(k.ToString, VbStrConv.Wide) & ".", fnt, Brushes.Black, 0, CSng(moniti(1) + 13 + kaigyou))
+                    g.DrawString(StrConv(k.ToString, VbStrConv.Wide) & ".", fnt, Brushes.Black, 0, moniti(1) + 13 + kaigyou)
                     gyou2(20, moniti(1) + kaigyou, mondai(k), 20)
-                    g.DrawString(StrConv((k + 3).ToString, VbStrConv.Wide) & ".", fnt, Brushes.Black, CSng(0 + offset), CSng(moniti(1) + 13 + kaigyou))
+                    g.DrawString(StrConv((k + 3).ToString, VbStrConv.Wide) & ".", fnt, Brushes.Black, 0 + offset, moniti(1) + 13 + kaigyou)
                     gyou2(20 + offset, moniti(1) + kaigyou, mondai(3 + k), 20)
 
                 Next
@@ -1033,11 +1033,11 @@ Public Class Form62
                     ' monkotas entry is not a whole number.
                     Zukei2(Integer.Parse(Form61.monkotas(10 + k)))
                     g.DrawImage(pic, 0, kaigyou)
-                    g.DrawString(StrConv(k.ToString, VbStrConv.Wide) & ".", fnt, Brushes.Black, 0, CSng(moniti(1) + 13 + kaigyou))
+                    g.DrawString(StrConv(k.ToString, VbStrConv.Wide) & ".", fnt, Brushes.Black, 0, moniti(1) + 13 + kaigyou)
                     gyou2(20, moniti(1) + kaigyou, mondai(k), 20)
                     Zukei2(Integer.Parse(Form61.monkotas(13 + k)))
                     g.DrawImage(pic, offset, kaigyou)
-                    g.DrawString(StrConv((k + 3).ToString, VbStrConv.Wide) & ".", fnt, Brushes.Black, CSng(0 + offset), CSng(moniti(1) + 13 + kaigyou))
+                    g.DrawString(StrConv((k + 3).ToString, VbStrConv.Wide) & ".", fnt, Brushes.Black, 0 + offset, moniti(1) + 13 + kaigyou)
                     gyou2(20 + offset, moniti(1) + kaigyou, mondai(3 + k), 20)
                 Next
         End Select
