@@ -747,6 +747,8 @@ Public Class Form26
                             xx2 = xx2 + 15 + 2
                             flag1 = 6
                             flag4 = 2
+                            hh5 = xx2
+                            hh6 = s1.Length - s1.IndexOf("√")
                         ElseIf s1.Substring(ii, 1) = "Æ" Then
                             'プラマイ
                             g3.DrawString("+", fonttype1, Brushes.Black, xx2 + hh, yy - 14)
@@ -770,7 +772,7 @@ Public Class Form26
                         End If
                     Next
                     If s1.IndexOf("√") >= 0 Then
-                        g3.DrawLine(pen1b, flag2 - 3 + hh, yy - 11, If(hh4 > 0, hh4 + hh, flag2 - 3 + hh + 15 * (s1.Length - s1.IndexOf("√")) - 7), yy - 11)
+                        g3.DrawLine(pen1b, hh5 + hh, yy - 11, If(hh4 > 0, hh4 + hh, hh5 + hh + 15 * hh6 - 7), yy - 11) '線を引く
                     End If
                     For jj = 0 To s2.Length - 1
                         If s2.Substring(jj, 1) >= "a" And s2.Substring(jj, 1) <= "z" Then

@@ -552,6 +552,8 @@ Public Class Form41
                                     x = x + 15 + 2
                                     lastx = 6
                                     overh = 2
+                                    xr = x
+                                    len1 = ss1.Length - ss1.IndexOf("√")
                                 Else
                                     If ss1.Substring(j, 1) = "Æ" Then
                                         g3.DrawString("+", fnt, Brushes.Black, x + xhihuku, yy - 14)
@@ -578,7 +580,7 @@ Public Class Form41
                                 End If
                             Next
                             If ss1.IndexOf("√") >= 0 Then
-                                g3.DrawLine(pen1b, frs - 3 + xhihuku, yy - 11, If(imax > 0, imax + xhihuku, frs - 3 + xhihuku + 15 * (ss1.Length - ss1.IndexOf("√")) - 7), yy - 11)
+                                g3.DrawLine(pen1b, xr + xhihuku, yy - 11, If(imax > 0, imax + xhihuku, xr + xhihuku + 15 * len1 - 7), yy - 11)
                             End If
                             shita = 23
                             For ck As Integer = 0 To ss2.Length - 1

@@ -634,6 +634,8 @@ Public Class Form56
                                 lef2 += 15 + 2
                                 s3 = 6
                                 s5 = 2
+                                stl = lef2
+                                i5 = spst2.Length - spst2.IndexOf("√")
                             ElseIf spst2.Substring(q, 1) = "Æ" Then
                                 g3.DrawString("+", fonttype1, Brushes.Black, lef2 + i4, yy - 14)
                                 g3.DrawString("-", fonttype1, Brushes.Black, lef2 + i4, yy - 4)
@@ -655,7 +657,7 @@ Public Class Form56
                             End If
                         Next
                         If spst2.IndexOf("√") >= 0 Then
-                            g3.DrawLine(pen1b, s4 - 3 + i4, yy - 11, If(lef4 > 0, lef4 + i4, s4 - 3 + i4 + 15 * (spst2.Length - spst2.IndexOf("√")) - 7), yy - 11)
+                            g3.DrawLine(pen1b, stl + i4, yy - 11, If(lef4 > 0, lef4 + i4, stl + i4 + 15 * i5 - 7), yy - 11)
                         End If
                         For r As Integer = 0 To spst3.Length - 1
                             If spst3.Substring(r, 1) >= "a" And spst3.Substring(r, 1) <= "z" Then
